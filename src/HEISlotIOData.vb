@@ -1,0 +1,89 @@
+Option Strict On
+
+Public Class HEISlotIOData
+  Public SlotNum As Integer = -1
+  Public IODataFormat As Byte 'BeerHEIProtocol.HEIIODataFormat
+  Public IOData(-1) As Byte
+
+  Public ReadOnly Property IsInput() As Boolean
+    Get
+      ' Slot is input if the byte data format can be input.
+      Select Case IODataFormat
+        ' Formats 0, 2, 5, 13 and 17 count as both input and output; 14 is input only.
+        Case 0, 2, 5, 13, 14, 17
+          Return True
+        Case Else
+          Return False
+      End Select
+    End Get
+  End Property
+
+  Public ReadOnly Property IsOutput() As Boolean
+    Get
+      ' Slot is output if the data is ouput.
+      ' Since the communication protocol overlaps (incorrectly) the IO formats, need to be very specific with the outputs
+      ' 0x00: AB 00 01 = Input / Output with bit mask of 1 byte
+      ' 0x02: AB 02 01 00 = Input / Output with bit mask of 1 byte
+      ' 0x05: AB 05 01 00 = Input / Output with bit mask of 1 byte
+      ' 0x0D: AB 0D 01 00 = Input / Output with bit mask of 1 byte
+      ' 0x0F: AB 0F 01 = Output Only with bit mask of 1 byte
+      ' 0x11: AB 11 01 = Output Only with bit mask of 1 byte
+      Select Case IODataFormat
+        ' 15 is output only; 14 is not an output here.
+        Case 0, 2, 5, 13, 15, 17
+          Return True
+        Case Else
+          Return False
+      End Select
+    End Get
+  End Property
+
+  Friend Function ParseIOData(ByVal data() As Byte, ByVal ndx As Integer) As Integer
+    Dim nRead As Integer = ndx
+
+    IODataFormat = data(nRead)
+    nRead += 1
+    Dim sz As Integer = data(nRead)
+    nRead += 1
+
+    If sz = 255 Then
+      sz = ByteConverter.ToUInt16(data, nRead)
+      nRead += 2
+    End If
+    ' Appends rather than replaces, so several IO blocks for one slot accumulate in IOData.
+    Dim nDataAppendNdx As Integer = IOData.Length
+    ReDim Preserve IOData(nDataAppendNdx + sz - 1)
+    Array.Copy(data, nRead, IOData, nDataAppendNdx, sz)
+    nRead += sz
+
+    Return nRead
+  End Function
+
+  Friend Function ToBytes() As Byte()
+    Dim ndx As Integer
+    Dim tmp(8 + IOData.Length - 1) As Byte
+
+    ndx = 0
+    tmp(ndx) = CByte(BeerHEIProtocol.HEIConfigBlockType.SlotModuleIOData)
+    ndx += 1
+    ' SlotNum must be 0 or more, since the default -1 makes CByte throw. Numbers from 255 up take
+    ' four bytes.
+    If SlotNum < 255 Then
+      tmp(ndx) = CByte(SlotNum)
+      ndx += 1
+    Else
+      Array.Copy(ByteConverter.GetBytes(SlotNum), 0, tmp, ndx, 4)
+      ndx += 4
+    End If
+
+    tmp(ndx) = IODataFormat
+    ndx += 1
+
+    ' IOData longer than 255 bytes makes CByte throw OverflowException.
+    tmp(ndx) = CByte(IOData.Length)
+    ndx += 1
+    Array.Copy(IOData, 0, tmp, ndx, IOData.Length)
+
+    Return tmp
+  End Function
+End Class

@@ -1,0 +1,53 @@
+Partial Class frmOptions
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    Friend WithEvents NoteLabel As System.Windows.Forms.Label
+    Friend WithEvents OkButton2 As System.Windows.Forms.Button
+    Friend WithEvents CancelButton2 As System.Windows.Forms.Button
+    Friend WithEvents IconList As System.Windows.Forms.ImageList
+    Friend WithEvents OptionsTabs As System.Windows.Forms.TabControl
+    Friend WithEvents GeneralTab As System.Windows.Forms.TabPage
+    Friend WithEvents DatabaseTab As System.Windows.Forms.TabPage
+    Friend WithEvents NetworkTab As System.Windows.Forms.TabPage
+    Friend WithEvents SecurityTab As System.Windows.Forms.TabPage
+    Friend WithEvents LoggingTab As System.Windows.Forms.TabPage
+    Friend WithEvents AdvancedTab As System.Windows.Forms.TabPage
+    Friend WithEvents ExportTab As System.Windows.Forms.TabPage
+    Friend WithEvents AboutTab As System.Windows.Forms.TabPage
+    Friend WithEvents GeneralPanel As System.Windows.Forms.Panel
+    Friend WithEvents ServerGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents PrimaryModeRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SecondaryModeRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents FallbackModeRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ServerLabel As System.Windows.Forms.Label
+    Friend WithEvents HostTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents HostPanel As System.Windows.Forms.Panel
+    Friend WithEvents PortLabel As System.Windows.Forms.Label
+    Friend WithEvents SapAiiServerTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents UserLabel2 As System.Windows.Forms.Label
+    Friend WithEvents SapAiiPortTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents UserPanel As System.Windows.Forms.Panel
+    Friend WithEvents PasswordLabel As System.Windows.Forms.Label
+    Friend WithEvents ProgisticsServerTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents PasswordPanel As System.Windows.Forms.Panel
+    Friend WithEvents TimeoutLabel As System.Windows.Forms.Label
+    Friend WithEvents DbConnectionStringTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents BrowseButton2 As System.Windows.Forms.Button
+    Friend WithEvents FolderLabel As System.Windows.Forms.Label
+    Friend WithEvents FileLabel As System.Windows.Forms.Label
+    Friend WithEvents FilePanel As System.Windows.Forms.Panel
+    Friend WithEvents StatusLabel As System.Windows.Forms.Label
+    Friend WithEvents BodyLabel As System.Windows.Forms.Label
+    Friend WithEvents UseDualHeadedPrinterCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents RecipientLabel As System.Windows.Forms.Label
+    Friend WithEvents BottomAppSerialPortComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents FormatLabel As System.Windows.Forms.Label
+    Friend WithEvents TopAppSerialPortComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents DisconnectButton As System.Windows.Forms.Button
+    Friend WithEvents StatusLabel2 As System.Windows.Forms.Label
+    Friend WithEvents DetailLabel As System.Windows.Forms.Label
+    Friend WithEvents ProgressPanel As System.Windows.Forms.Panel
+    Friend WithEvents ResultLabel As System.Windows.Forms.Label
+    Friend WithEvents RfidIpTextBox As System.Windows.Forms.TextBox
+End Class
