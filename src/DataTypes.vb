@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports RenleTro
 
 
-Module DataTypes
+Public Module DataTypes
 
 #Region "Constants used in DB functions & Settings"
 

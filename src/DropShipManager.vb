@@ -231,7 +231,7 @@ Public Class DropShipManager
             Return False
         End If
         If Not m_ShippingDb.IsOpen Then
-            m_ShippingDb.OpenDatabase(Settings.BRIRONOShippingDBConnectionString)
+            m_ShippingDb.OpenDatabase(Settings.ADSIShippingDBConnectionString)
             If Not m_ShippingDb.IsOpen Then
                 er.Add("No connection to MELVEFEN shipping database.")
                 Return False

@@ -23,7 +23,7 @@ Public Class frmEnterDocNum
         MyBase.OnLoad(e)
         db = RenleTro.DBManager2.GetInstance()
         If Not db.IsOpen Then
-            db.OpenDatabase(Global.Holders.SettingsModule.Settings.BRIRONOShippingDBConnectionString, 30)
+            db.OpenDatabase(Global.Holders.SettingsModule.Settings.ADSIShippingDBConnectionString, 30)
         End If
     End Sub
 

@@ -405,7 +405,92 @@ Namespace My
                 Me("UseDirectShipOnly") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("3000")>  _
+        Public Property RFIDPort() As Integer
+            Get
+                Return CType(Me("RFIDPort"),Integer)
+            End Get
+            Set
+                Me("RFIDPort") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("45")>  _
+        Public Property ReadSensitivity() As Byte
+            Get
+                Return CType(Me("ReadSensitivity"),Byte)
+            End Get
+            Set
+                Me("ReadSensitivity") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
+        Public Property WriteSensitivity() As Byte
+            Get
+                Return CType(Me("WriteSensitivity"),Byte)
+            End Get
+            Set
+                Me("WriteSensitivity") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("9600")>  _
+        Public Property PrinterAllowableVariance() As Integer
+            Get
+                Return CType(Me("PrinterAllowableVariance"),Integer)
+            End Get
+            Set
+                Me("PrinterAllowableVariance") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("False")>  _
+        Public Property SaveDeliveryToHDrive() As Boolean
+            Get
+                Return CType(Me("SaveDeliveryToHDrive"),Boolean)
+            End Get
+            Set
+                Me("SaveDeliveryToHDrive") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
+        Public Property Log_Max_Item_Details() As Integer
+            Get
+                Return CType(Me("Log_Max_Item_Details"),Integer)
+            End Get
+            Set
+                Me("Log_Max_Item_Details") = value
+            End Set
+        End Property
     End Class
+    
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.Outbound_Verify.My.MySettings
+            Get
+                Return Global.Outbound_Verify.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
 
 Namespace Global.Holders
