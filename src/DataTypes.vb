@@ -28,6 +28,47 @@ Public Module DataTypes
 
 #End Region
 
+#Region "Texts, formats and limits used by the data types"
+
+    Public Const LocalizeString_DataTypes_OrderDetail_ToString As String = "Delivery {0}: {1} line items, {2} expected"
+    Public Const LocalizeString_DataTypes_LineItemDetail_ToString As String = "Delivery {0} line {1}: GTIN {2}, {3} expected"
+    Public Const LocalizeString_DataTypes_PackageDetail_ObsId As String = "yyyyMMddHHmmssfff"
+    Public Const LocalizeString_DataTypes_LineItemWithSNDetail_ToString_EmptyGTINString As String = "(no SGTIN)"
+    Public Const LocalizeString_DataTypes_LineItemWithSNDetail_ToString As String = "Delivery {0} line {1}: GTIN {2}, package {3} of {4}, {5}"
+    Public Const LocalizeString_ToString_Currency_StringFormatString As String = "C"
+    Public Const LocalizeString_DataTypes_DropShipPackageDetail_ToString As String = ", "
+    Public Const LocalizeString_DataTypes_ProductInfo_ToString As String = "{0} {1} {2}"
+    Public Const LocalizeString_DeliveryItem_INCO2_WalMartS2S As String = "S2S"
+    Public Const LocalizeString_DeliveryItem_Dimension As String = "{0} x {1} x {2}"
+    Public Const LocalizeString_DataTypes_ProductionStatusInfo_DateCode_Divider As String = "00"
+    Public Const LocalizeString_DataTypes_ProductionStatusInfo_ResetForNewPallet_Prefix As String = "P"
+    Public Const LocalizeString_DataTypes_ProductionStatusInfo_ResetForNewPallet_IDTimeFormat As String = "yyMMddHHmmss"
+    Public Const LocalizeString_Exception_Arg_String As String = "The object compared is not of the same type."
+
+    Public Const UInt40MaxValue As ULong = 1099511627775UL
+    ''' <summary>
+    ''' SAP's message number of a package that SAP has not yet answered.
+    ''' </summary>
+    Public Const SAPReplyMsgNum_Unconfirmed As Integer = -1
+
+    ''' <summary>
+    ''' The UPC within a GTIN-14 starts after the indicator digit and the leading zero and has
+    ''' 12 digits.
+    ''' </summary>
+    Public Const LineItemGTINStartIndex As Integer = 2
+    Public Const LineItemGTINLength As Integer = 12
+
+    ''' <summary>
+    ''' The UPC of Length digits taken from GTIN14 at StartIndex, with its check digit computed
+    ''' for those digits.
+    ''' </summary>
+    Public Function GetUPCFromGTIN14(ByVal GTIN14 As String, ByVal StartIndex As Integer, ByVal Length As Integer) As String
+        Dim Body As String = GTIN14.Substring(StartIndex, Length - 1)
+        Return Body & GS1.GTIN.CheckDigit(Body)
+    End Function
+
+#End Region
+
 #Region "SAP Delivery Order classes"
 
     ''' <summary>

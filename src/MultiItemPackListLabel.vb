@@ -271,4 +271,11 @@ Public Class MultiItemPackListLabel
             Stop
         End Try
     End Function
+    ''' <summary>
+    ''' Field text with the printer's control characters (ZPL's ^ and ~) written as HTML
+    ''' character references, so that text from a delivery cannot end or start a command.
+    ''' </summary>
+    Private Shared Function HTMLEncodePrintCChars(ByVal Text As String) As String
+        Return Text.Replace("^", "&#94;").Replace("~", "&#126;")
+    End Function
 End Class

@@ -117,13 +117,14 @@ Public Class PackingLabel
             pm3 = ""
             pm4 = ""
             If Pkg.DelDoc.Delivery.EndMessage IsNot Nothing Then
+                Dim EndMessage As String = String.Join(" ", Pkg.DelDoc.Delivery.EndMessage)
                 ' Each part is the rest of the message from its offset. For a 120-character
                 ' message pm1 holds all 120, pm2 characters 50 to 119, pm3 characters 100 to 119,
                 ' and pm4 stays empty. An empty or Nothing message leaves all four empty.
-                If Pkg.DelDoc.Delivery.EndMessage.Length > 0 Then pm1 = Pkg.DelDoc.Delivery.EndMessage.Substring(0)
-                If Pkg.DelDoc.Delivery.EndMessage.Length > 50 Then pm2 = Pkg.DelDoc.Delivery.EndMessage.Substring(50)
-                If Pkg.DelDoc.Delivery.EndMessage.Length > 100 Then pm3 = Pkg.DelDoc.Delivery.EndMessage.Substring(100)
-                If Pkg.DelDoc.Delivery.EndMessage.Length > 150 Then pm4 = Pkg.DelDoc.Delivery.EndMessage.Substring(150)
+                If EndMessage.Length > 0 Then pm1 = EndMessage.Substring(0)
+                If EndMessage.Length > 50 Then pm2 = EndMessage.Substring(50)
+                If EndMessage.Length > 100 Then pm3 = EndMessage.Substring(100)
+                If EndMessage.Length > 150 Then pm4 = EndMessage.Substring(150)
             End If
 
             ' Argument position n fills the slot made from tokenNames(n) in

@@ -1,6 +1,6 @@
 Option Strict On
 Imports NorthernApex.General
-Imports NorthernApex.RFID.EPCglobal
+Imports RenleTro.RFID.EPCglobal
 
 ''' <summary>
 ''' One tag read during outbound checks. Two instances are equal when their hex IDs match,

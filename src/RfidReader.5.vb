@@ -1,6 +1,6 @@
 Option Strict On
 
-Imports NorthernApex
+Imports RenleTro
 Imports System.Threading
 
 Partial Public Class RfidReader

@@ -3,7 +3,7 @@ Imports System.Net
 Imports System.IO
 Imports System.Text
 Imports System.Threading
-Imports NorthernApex.RFID.EPCglobal
+Imports RenleTro.RFID.EPCglobal
 Imports Holders
 
 Public Class SAPAIIControl

@@ -1,6 +1,6 @@
 Imports Outbound_Verify.DataTypes
-Imports NorthernApex
-Imports NorthernApex.GS1
+Imports RenleTro
+Imports RenleTro.GS1
 Imports System.IO
 
 ''' <summary>

@@ -1,6 +1,6 @@
 Option Explicit On
 Option Strict On
-Imports NorthernApex.RFID.EPCglobal
+Imports RenleTro.RFID.EPCglobal
 Imports Holders
 
 Partial Public Class ShippingManager

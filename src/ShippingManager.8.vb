@@ -2,7 +2,7 @@ Imports Outbound_Verify.CustomExceptions.CloseReadException
 Imports System.Net.Sockets
 Imports System.Collections.Generic
 Imports System.Text
-Imports NorthernApex
+Imports RenleTro
 
 Partial Public Class ShippingManager
 

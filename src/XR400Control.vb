@@ -1,4 +1,4 @@
-Imports NorthernApex
+Imports RenleTro
 
 Public Class XR400Control
 

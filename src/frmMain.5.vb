@@ -1,5 +1,5 @@
-Imports NorthernApex
-Imports NorthernApex.Windows.Forms
+Imports RenleTro
+Imports RenleTro.Windows.Forms
 Imports Holders
 
 Partial Public Class frmMain

@@ -1,4 +1,4 @@
-Imports NorthernApex
+Imports RenleTro
 Imports System.IO.Ports
 Imports Holders
 

@@ -1,5 +1,5 @@
 Imports Holders
-Imports NorthernApex
+Imports RenleTro
 
 Partial Public Class frmOptions
     Inherits Form
