@@ -6,6 +6,9 @@ Public Module Constants
 
     Public Const cTrue As Boolean = True
     Public Const cFalse As Boolean = False
+    ' Results of the reader's commands (RfidReader).
+    Public Const cSuccess As Boolean = True
+    Public Const cFail As Boolean = False
 
     ' SAP partner functions of a delivery's addresses (ADDR1_VAL.ADDR_GROUP).
     Public Const cAddrGroupShipTo As String = "WE"
