@@ -66,3 +66,11 @@ Public Module Constants
     End Sub
 
 End Module
+
+''' <summary>
+''' Commands that a PML observation carries to SAP AII.
+''' </summary>
+Public NotInheritable Class SAPOrderCmds
+    ''' <summary>Completes a delivery in SAP although not all of its cartons were shipped.</summary>
+    Public Const FORCECOMPLETE As String = "FORCECOMPLETE"
+End Class

@@ -52,9 +52,9 @@ Public Class DBManager
         Dim mSqlCmd As SqlCommand = Nothing
         Dim mSqlDr As SqlDataReader = Nothing
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupShipper), CustNum)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupShipper)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, CustNum)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -79,9 +79,9 @@ Public Class DBManager
         Dim mSqlDr As SqlDataReader = Nothing
         Dim mSQLString As String
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupProduct), GTIN14)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupProduct)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, GTIN14)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -122,11 +122,11 @@ Public Class DBManager
         mIsMixedLine2 = Nothing
         mMixedLine = 0
 
-        Dim mCommand As String
+        Dim mCommand As SqlCommand
         Dim mExecuteSingleResult As Object
         Dim mExecuteSingleResultStr As String
         Try
-            mCommand = String.Format(Locale.Lookup(LocalizedString.sql_GetMaxCountFromMixHist), GTIN14, mProductIndicator, Now.ToString)
+            mCommand = NewCommand(Locale.Lookup(LocalizedString.sql_GetMaxCountFromMixHist), GTIN14, mProductIndicator, Now.ToString)
             mExecuteSingleResult = ExecuteSingleItemQuery(mCommand)
             If Not (mExecuteSingleResult Is Nothing) Then
                 mExecuteSingleResultStr = CStr(mExecuteSingleResult)
@@ -141,7 +141,7 @@ Public Class DBManager
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption21) & ex.Message)
         End Try
         Try
-            mCommand = String.Format(Locale.Lookup(LocalizedString.sql_GetScanEndFromMixHist), GTIN14, mProductIndicator, Now.ToString)
+            mCommand = NewCommand(Locale.Lookup(LocalizedString.sql_GetScanEndFromMixHist), GTIN14, mProductIndicator, Now.ToString)
             mExecuteSingleResult = ExecuteSingleItemQuery(mCommand)
             If Not (mExecuteSingleResult Is Nothing) Then
                 mExecuteSingleResultStr = CStr(mExecuteSingleResult)
@@ -156,7 +156,7 @@ Public Class DBManager
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption21) & ex.Message)
         End Try
         Try
-            mCommand = String.Format(Locale.Lookup(LocalizedString.sql_GetMixProdMaxCountFromMixHist), GTIN14, mMixedProductIndicator, Now.ToString)
+            mCommand = NewCommand(Locale.Lookup(LocalizedString.sql_GetMixProdMaxCountFromMixHist), GTIN14, mMixedProductIndicator, Now.ToString)
             mExecuteSingleResult = ExecuteSingleItemQuery(mCommand)
             If Not (mExecuteSingleResult Is Nothing) Then
                 Try
@@ -170,7 +170,7 @@ Public Class DBManager
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption21) & ex.Message)
         End Try
         Try
-            mCommand = String.Format(Locale.Lookup(LocalizedString.sql_GetMixedLineIndicator), GTIN14, mMixedProductIndicator)
+            mCommand = NewCommand(Locale.Lookup(LocalizedString.sql_GetMixedLineIndicator), GTIN14, mMixedProductIndicator)
             mExecuteSingleResult = ExecuteSingleItemQuery(mCommand)
             If Not (mExecuteSingleResult Is Nothing) Then
                 mIsMixedLine2 = CStr(mExecuteSingleResult)
@@ -181,7 +181,7 @@ Public Class DBManager
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption21) & ex.Message)
         End Try
         Try
-            mCommand = String.Format(Locale.Lookup(LocalizedString.sql_GetMixedLine), GTIN14, mIsMixedLine2)
+            mCommand = NewCommand(Locale.Lookup(LocalizedString.sql_GetMixedLine), GTIN14, mIsMixedLine2)
             mExecuteSingleResult = ExecuteSingleItemQuery(mCommand)
             If Not (mExecuteSingleResult Is Nothing) Then
                 Try
@@ -207,9 +207,9 @@ Public Class DBManager
         Dim mSqlDr As SqlDataReader = Nothing
 
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupShippingStatus), LineNum)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupShippingStatus)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, LineNum)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -234,17 +234,17 @@ Public Class DBManager
 
     Public Sub UpdateShippingStatus(ByVal LineNum As Integer, ByVal Count As Integer)
         Dim mRowsAffected As Boolean = False
-        Dim mSqlUpdateCmd As String
-        Dim mSQLString As String
+        Dim mSqlUpdateCmd As SqlCommand
+        Dim mSQLString As SqlCommand
         Try
-            mSqlUpdateCmd = String.Format(Locale.Lookup(LocalizedString.SetLastShippedPkgNum), LineNum, Count, DateTime.Now.ToString)
+            mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.SetLastShippedPkgNum), LineNum, Count, DateTime.Now.ToString)
             mRowsAffected = (ExecuteNonQuery(mSqlUpdateCmd) = 1)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption11) & ex.Message)
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = String.Format(Locale.Lookup(LocalizedString.InsertLastShippedPkgNum), LineNum, Count, DateTime.Now.ToString)
+                mSQLString = NewCommand(Locale.Lookup(LocalizedString.InsertLastShippedPkgNum), LineNum, Count, DateTime.Now.ToString)
                 Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
             Catch ex As Exception
                 AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption11) & ex.Message)
@@ -253,16 +253,16 @@ Public Class DBManager
     End Sub
 
     Public Sub LogTagActivity(ByVal SGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96, ByVal SensorId As String, ByVal ReaderId As String, ByVal ObsId As String)
-        Dim mSQLString As String
+        Dim mSQLString As SqlCommand
         Dim mStatusString As String
         Try
             If Not (ObsId Is Nothing) Then
-                mStatusString = Locale.Lookup(LocalizedString.FieldSeparator) & ObsId & Locale.Lookup(LocalizedString.FieldSeparator)
+                mStatusString = ObsId
             Else
                 mStatusString = Locale.Lookup(LocalizedString.LogTagActivityStatusStringNotSent)
             End If
 
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.LogTagActivitySQLCmd), _
+            mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogTagActivitySQLCmd), _
                                        SGTIN96Value.GetEncodingString, SGTIN96Value.GTINValue.ToString, SensorId, ReaderId, mStatusString, DateTime.Now.ToString)
             Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
         Catch ex As Exception
@@ -272,10 +272,10 @@ Public Class DBManager
 
     Public Sub UpdateTagStatus(ByVal SGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96, ByVal ReaderId As String)
         Dim mRowsAffected As Boolean = False
-        Dim mSqlUpdateCmd As String
-        Dim mSQLString As String
+        Dim mSqlUpdateCmd As SqlCommand
+        Dim mSQLString As SqlCommand
         Try
-            mSqlUpdateCmd = String.Format(Locale.Lookup(LocalizedString.UpdateTagStatusSQLCmd), _
+            mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.UpdateTagStatusSQLCmd), _
                                           SGTIN96Value.GetEncodingString, ReaderId, DateTime.Now.ToString)
             mRowsAffected = (ExecuteNonQuery(mSqlUpdateCmd) = 1)
         Catch ex As Exception
@@ -283,7 +283,7 @@ Public Class DBManager
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = String.Format(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmd), _
+                mSQLString = NewCommand(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmd), _
                                            SGTIN96Value.GetEncodingString, SGTIN96Value.GTINValue.ToString, ReaderId, DateTime.Now.ToString)
                 Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
             Catch ex As Exception
@@ -294,10 +294,10 @@ Public Class DBManager
 
     Public Sub UpdateTagStatus(ByVal SGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96, ByVal ReaderId As String, ByVal PalletId As String)
         Dim mRowsAffected As Boolean = False
-        Dim mSqlUpdateCmd As String
-        Dim mSQLString As String
+        Dim mSqlUpdateCmd As SqlCommand
+        Dim mSQLString As SqlCommand
         Try
-            mSqlUpdateCmd = String.Format(Locale.Lookup(LocalizedString.UpdateTagStatusSQLCmdWithPallet), _
+            mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.UpdateTagStatusSQLCmdWithPallet), _
                                           SGTIN96Value.GetEncodingString, ReaderId, PalletId, DateTime.Now.ToString)
             mRowsAffected = (ExecuteNonQuery(mSqlUpdateCmd) = 1)
         Catch ex As Exception
@@ -305,7 +305,7 @@ Public Class DBManager
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = String.Format(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmdWithPallet), _
+                mSQLString = NewCommand(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmdWithPallet), _
                                            SGTIN96Value.GetEncodingString, SGTIN96Value.GTINValue.ToString, ReaderId, PalletId, DateTime.Now.ToString)
                 Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
             Catch ex As Exception
@@ -317,7 +317,7 @@ Public Class DBManager
 
     Public Sub UpdatePalletTagId(ByVal PalletId As String, ByVal PalletSGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96)
         Try
-            Dim mSQLString As String = String.Format(Locale.Lookup(LocalizedString.UpdatePalletTagIdSQLCmd), _
+            Dim mSQLString As SqlCommand = NewCommand(Locale.Lookup(LocalizedString.UpdatePalletTagIdSQLCmd), _
                                        PalletId, PalletSGTIN96Value.GetEncodingString)
             Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
         Catch ex As Exception
@@ -332,9 +332,9 @@ Public Class DBManager
         Dim mSqlDr As SqlDataReader = Nothing
 
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.LookupTagStatusSQLCmd), SGTIN96Value.GetEncodingString)
+            mSQLString = Locale.Lookup(LocalizedString.LookupTagStatusSQLCmd)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, SGTIN96Value.GetEncodingString)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -364,9 +364,9 @@ Public Class DBManager
 
     Public Sub LogSAPPost(ByVal PostInfo As SAPAIIControl.SAPPostInfo)
         Dim mStatusString As String = Locale.Lookup(LocalizedString.LogTagActivityStatusStringNotSent)
-        Dim mSQLString As String
+        Dim mSQLString As SqlCommand
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.LogSAPPostSQLCmd), _
+            mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogSAPPostSQLCmd), _
                                        PostInfo.SensorId, PostInfo.ReaderId, PostInfo.ObsId, PostInfo.TimeStamp, mStatusString, PostInfo.StatusCode)
 
             ExecuteNonQuery(mSQLString)
@@ -378,10 +378,10 @@ Public Class DBManager
         Dim mStatusString As String
         Dim mRowsAffected As Boolean = False
         mStatusString = Locale.Lookup(LocalizedString.LogTagActivityStatusStringNotSent)
-        Dim mSqlUpdateCmd As String
-        Dim mSQLString As String
+        Dim mSqlUpdateCmd As SqlCommand
+        Dim mSQLString As SqlCommand
         Try
-            mSqlUpdateCmd = String.Format(Locale.Lookup(LocalizedString.LogSAPReplyUpdateSQLCmd), _
+            mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.LogSAPReplyUpdateSQLCmd), _
                                        ReplyInfo.SensorId, ReplyInfo.ReaderId, ReplyInfo.Id, ReplyInfo.TimeStamp, mStatusString, ReplyInfo.MessageNum, ReplyInfo.ExtCmd)
             mRowsAffected = (ExecuteNonQuery(mSqlUpdateCmd) = 1)
         Catch ex As Exception
@@ -389,7 +389,7 @@ Public Class DBManager
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = String.Format(Locale.Lookup(LocalizedString.LogSAPReplySQLCmd), _
+                mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogSAPReplySQLCmd), _
                                            ReplyInfo.SensorId, ReplyInfo.ReaderId, ReplyInfo.Id, ReplyInfo.TimeStamp, mStatusString, ReplyInfo.MessageNum, ReplyInfo.ExtCmd)
                 Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
             Catch ex As Exception
@@ -406,6 +406,7 @@ Public Class DBManager
         Try
             Using mSqlCmd As SqlCommand = mSqlConnection.CreateCommand
                 mSqlCmd.CommandText = Locale.Lookup(LocalizedString.sp_LookupDeclaredValue)
+                mSqlCmd.CommandType = CommandType.StoredProcedure
                 Dim mBUPartnerParam As SqlParameter = mSqlCmd.Parameters.AddWithValue(Locale.Lookup(LocalizedString.BUPartner_Param), BUPartner)
                 Dim mProductIDParam As SqlParameter = mSqlCmd.Parameters.AddWithValue(Locale.Lookup(LocalizedString.ProductID_Param), ProductID)
                 Try
@@ -467,10 +468,10 @@ Public Class DBManager
 
     Public Function AddShippingLabelTemplate(ByVal SLTInfo As DataTypes.ShippingLabelTemplateInfo) As Boolean
         Try
-            Dim mSqlCommand As String = String.Format(Locale.Lookup(LocalizedString.sql_AddSLT), _
-                                        SLTInfo.BUPartner.Replace(Locale.Lookup(LocalizedString.FieldSeparator), Locale.Lookup(LocalizedString.EscapedFieldSeparator)), _
-                                        SLTInfo.Description.Replace(Locale.Lookup(LocalizedString.FieldSeparator), Locale.Lookup(LocalizedString.EscapedFieldSeparator)), _
-                                        SLTInfo.LabelTemplate.Replace(Locale.Lookup(LocalizedString.FieldSeparator), Locale.Lookup(LocalizedString.EscapedFieldSeparator)))
+            Dim mSqlCommand As SqlCommand = NewCommand(Locale.Lookup(LocalizedString.sql_AddSLT), _
+                                        SLTInfo.BUPartner, _
+                                        SLTInfo.Description, _
+                                        SLTInfo.LabelTemplate)
             Return (ExecuteNonQuery(mSqlCommand) > 0)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption28) & ex.Message)
@@ -484,9 +485,9 @@ Public Class DBManager
         Dim mSqlCmd As SqlCommand = Nothing
         Dim mSqlDr As SqlDataReader = Nothing
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupPackingLabelTemplate), BUPartner)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupPackingLabelTemplate)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, BUPartner)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -514,9 +515,9 @@ Public Class DBManager
         Dim mSqlCmd As SqlCommand = Nothing
         Dim mSqlDr As SqlDataReader = Nothing
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupShippingLabelTemplate), BUPartner)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupShippingLabelTemplate)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, BUPartner)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -537,10 +538,10 @@ Public Class DBManager
 
     Public Function UpdateShippingLabelTemplate(ByVal SLTInfo As DataTypes.ShippingLabelTemplateInfo) As Boolean
         Try
-            Dim mSqlCommand As String = String.Format(Locale.Lookup(LocalizedString.sql_UpdateSLT), _
+            Dim mSqlCommand As SqlCommand = NewCommand(Locale.Lookup(LocalizedString.sql_UpdateSLT), _
                                         SLTInfo.BUPartner, _
-                                        SLTInfo.Description.Replace(Locale.Lookup(LocalizedString.FieldSeparator), Locale.Lookup(LocalizedString.EscapedFieldSeparator)), _
-                                        SLTInfo.LabelTemplate.Replace(Locale.Lookup(LocalizedString.FieldSeparator), Locale.Lookup(LocalizedString.EscapedFieldSeparator)))
+                                        SLTInfo.Description, _
+                                        SLTInfo.LabelTemplate)
             Return (ExecuteNonQuery(mSqlCommand) > 0)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption28) & ex.Message)
@@ -550,7 +551,7 @@ Public Class DBManager
 
     Public Function DeleteShippingLabelTemplate(ByVal BUPartner As String) As Boolean
         Try
-            Dim mSqlCommand As String = String.Format(Locale.Lookup(LocalizedString.sql_DeleteSLT), BUPartner)
+            Dim mSqlCommand As SqlCommand = NewCommand(Locale.Lookup(LocalizedString.sql_DeleteSLT), BUPartner)
             Return (ExecuteNonQuery(mSqlCommand) > 0)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption43) & ex.Message)
@@ -567,8 +568,8 @@ Public Class DBManager
         Dim mSqlDr As SqlDataReader = Nothing
 
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupBupartnerForceLoadInOrder), AsValueString(BUPartner, 10, True))
-            mSqlCmd = mSqlConnection.CreateCommand
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupBupartnerForceLoadInOrder)
+            mSqlCmd = NewCommand(mSQLString, BUPartner)
             mSqlCmd.CommandText = mSQLString
             mSqlDr = mSqlCmd.ExecuteReader
             Try
@@ -600,9 +601,9 @@ Public Class DBManager
         Dim mSqlCmd As SqlCommand = Nothing
         Dim mSqlDr As SqlDataReader = Nothing
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupCarrierInfo), VendorNumber)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupCarrierInfo)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, VendorNumber)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -634,9 +635,9 @@ Public Class DBManager
         Dim mSqlCmd As SqlCommand = Nothing
         Dim mSqlDr As SqlDataReader = Nothing
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupCountrySymbol), CountryAbbr)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupCountrySymbol)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, CountryAbbr)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -663,9 +664,9 @@ Public Class DBManager
         Dim mSqlCmd As SqlCommand = Nothing
         Dim mSqlDr As SqlDataReader = Nothing
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.sql_LookupSalesDivision), Code)
+            mSQLString = Locale.Lookup(LocalizedString.sql_LookupSalesDivision)
             SyncLock (mSqlConnectionLock)
-                mSqlCmd = mSqlConnection.CreateCommand
+                mSqlCmd = NewCommand(mSQLString, Code)
                 mSqlCmd.CommandText = mSQLString
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
@@ -690,9 +691,9 @@ Public Class DBManager
                                   ByVal BUPartner As String, _
                                   ByVal PkgNum As Integer, _
                                   ByVal MSN As String, ByVal TrackingNum As String)
-        Dim mSQLString As String
+        Dim mSQLString As SqlCommand
         Try
-            mSQLString = String.Format(Locale.Lookup(LocalizedString.LogShippingResults), _
+            mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogShippingResults), _
                             Timestamp.ToString, _
                             DocNum, BUPartner, PkgNum, MSN, TrackingNum)
             Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)

@@ -29,8 +29,8 @@ Public Class DBManager2
         'Build SQL to call
         Try
 
-            Dim strSql As String = SqlText.Get(SqlTexts.LookUpBatch, SqlConnectionManager.AsValueString(BatchId))
-            Dim cmd As SqlCommand = New SqlCommand(mSqlConnection)
+            Dim strSql As String = SqlText.Get(SqlTexts.LookUpBatch)
+            Dim cmd As SqlCommand = NewCommand(strSql, BatchId)
             cmd.CommandText = strSql
             Dim reader As SqlDataReader = cmd.ExecuteReader
             Try
@@ -50,7 +50,7 @@ Public Class DBManager2
         Catch ex As Exception
             TraceLog.WriteError(String.Format("DBManager2.LookupBatch: {0}", ex))
         End Try
-        Return True
+        Return False
     End Function
 
     Public Function LookupThirdPartyBillingInfo(ByVal CustId As String, ByVal DistChannel As String, ByVal Division As String, ByVal CarrierCode As String, ByRef ThirdPartyBillingAcct As String, ByRef ThirdPartyBillingAddress As DataTypes.AddressInfo) As Boolean
@@ -58,9 +58,9 @@ Public Class DBManager2
         ThirdPartyBillingAddress = Nothing
         'Build SQL to call
         Try
-            Dim strSql As String = SqlText.Get(SqlTexts.LookupThirdPartyBillingInfo, EscapeSqlValue(CustId), EscapeSqlValue(DistChannel), EscapeSqlValue(Division), EscapeSqlValue(CarrierCode))
+            Dim strSql As String = SqlText.Get(SqlTexts.LookupThirdPartyBillingInfo)
             SyncLock LockObj
-                Dim cmd As SqlCommand = New SqlCommand(mSqlConnection)
+                Dim cmd As SqlCommand = NewCommand(strSql, CustId, DistChannel, Division, CarrierCode)
                 cmd.CommandText = strSql
                 Dim reader As SqlDataReader = cmd.ExecuteReader
                 Try

@@ -1,5 +1,5 @@
 Public Class frmEnterDocNum
-    Private db As RenleTro.DBManager2
+    Private db As DBManager2
 
     Public Sub New()
         InitializeComponent()
@@ -21,7 +21,7 @@ Public Class frmEnterDocNum
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)
-        db = RenleTro.DBManager2.GetInstance()
+        db = DBManager2.GetInstance()
         If Not db.IsOpen Then
             db.OpenDatabase(Global.Holders.SettingsModule.Settings.ADSIShippingDBConnectionString, 30)
         End If

@@ -408,7 +408,7 @@ Partial Public Class frmMain
         Dim JalvaviaS2SLabelTemplateStr As String
         Dim JalvaviaS2SLabel As ShippingLabel = Nothing
 
-        JalvaviaS2SLabelTemplateStr = _database.LookupJalvaviaS2SLabelTemplate()
+        JalvaviaS2SLabelTemplateStr = _database.LookupWalmartS2SLabelTemplate()
 
         Try
             Logger.Log(EmbeddedStringReader.ReadString(26460), _

@@ -1,0 +1,50 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Net.Sockets
+Imports System.Threading
+
+''' <summary>
+''' Starts the stand-in hosts (stubs/Hosts, built with the tests) for a test class and stops them
+''' by their process id when the class is done.
+''' </summary>
+Public MustInherit Class HostsFixture
+    Implements IDisposable
+
+    Private ReadOnly mHosts As Process
+
+    Protected Sub New(ByVal hostNames As String, ByVal port As Integer)
+        Dim exe = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/Hosts/bin/Debug/net48/Hosts.exe"))
+        mHosts = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & hostNames) With {
+            .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
+        AddHandler mHosts.OutputDataReceived, Sub(s, e) Output.Enqueue(e.Data)
+        mHosts.BeginOutputReadLine()
+        For attempt = 1 To 100
+            Try
+                Using client As New TcpClient("127.0.0.1", port)
+                    Exit For
+                End Using
+            Catch ex As SocketException
+                Thread.Sleep(100)
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>The lines the hosts printed.</summary>
+    Public ReadOnly Output As New Concurrent.ConcurrentQueue(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        mHosts.Kill()
+        mHosts.WaitForExit()
+    End Sub
+
+End Class
+
+Public Class SqlHostFixture
+    Inherits HostsFixture
+
+    Public Sub New()
+        MyBase.New("sql", 1433)
+        AppStartup.gLogFolder = Path.Combine(Path.GetTempPath(), "ov-test-logs") & Path.DirectorySeparatorChar
+    End Sub
+
+End Class
