@@ -246,6 +246,7 @@ Public Class SAPAIIControl
          For Each SGTIN96Hex In SGTIN96HexList
             Observation = String.Concat(Observation, String.Format("<aii rid=""{0}""/>", SGTIN96Hex))
          Next
+         If SGTIN96HexList.Count > 1 Then Observation = String.Concat(Observation, "</aiis>")
 
          Observation = String.Concat(Observation, String.Format("</observation></observations><readers xmlns=""urn:epcglobal:pml:xsd:1""><reader rid=""{0}""/></readers>", PMLReaderId))
          Observation = String.Concat(Observation, "</pml>")
@@ -283,6 +284,7 @@ Public Class SAPAIIControl
                                                                          TrackingNumberList(Index)))
                End If
             Next
+            Observation = String.Concat(Observation, "</aiis>")
             Observation = String.Concat(Observation, String.Format("<upd rid=""{0}"" label=""{1}""/></observation></observations>", DocumentNum, PMLReaderId))
             Observation = String.Concat(Observation, "</pml>")
          End If
@@ -450,12 +452,14 @@ Public Class SAPAIIControl
             XMLDoc = New XmlDocument
             XMLDoc.XmlResolver = Nothing
             XMLDoc.LoadXml(ReplyInfo.Data)
+            Dim Ns As New XmlNamespaceManager(XMLDoc.NameTable)
+            Ns.AddNamespace("directmessage", XMLDoc.DocumentElement.NamespaceURI)
             Try
-               ReplyInfo.Id = XMLDoc.SelectSingleNode("/directmessage:message/directmessage:header").Attributes("id").Value
+               ReplyInfo.Id = XMLDoc.SelectSingleNode("/directmessage:message/directmessage:header", Ns).Attributes("id").Value
             Catch Exp As Exception
                WriteLogEntry("Parse SAP AII Reply Failure: " & Exp.Message)
             End Try
-            PtrListNode = XMLDoc.SelectNodes("/directmessage:message/directmessage:extParameters/directmessage:p")
+            PtrListNode = XMLDoc.SelectNodes("/directmessage:message/directmessage:extParameters/directmessage:p", Ns)
             Try
                For Each PtrNode In PtrListNode
                   Select Case PtrNode.Attributes("key").Value
@@ -468,12 +472,12 @@ Public Class SAPAIIControl
                WriteLogEntry("Parse SAP AII Reply Failure: " & Exp.Message)
             End Try
             Try
-               ReplyInfo.ReaderId = XMLDoc.SelectSingleNode("/directmessage:message/directmessage:process").Attributes("rid").Value
+               ReplyInfo.ReaderId = XMLDoc.SelectSingleNode("/directmessage:message/directmessage:process", Ns).Attributes("rid").Value
             Catch Exp As Exception
                WriteLogEntry("Parse SAP AII Reply Failure: " & Exp.Message)
             End Try
             Try
-               ReplyInfo.ExtCmd = XMLDoc.SelectSingleNode("/directmessage:message/directmessage:process").InnerText
+               ReplyInfo.ExtCmd = XMLDoc.SelectSingleNode("/directmessage:message/directmessage:process", Ns).InnerText
             Catch Exp As Exception
                WriteLogEntry("Parse SAP AII Reply Failure: " & Exp.Message)
             End Try

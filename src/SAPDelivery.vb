@@ -155,7 +155,6 @@ Public Class SAPDelivery
             End With
         Next
 
-        Found1 = Constants.cTrue
         If Found1 = Constants.cFalse Then AddToList(ErrorList, Constants.cSAPAIIErrorNoShipAddr)
         If FoundEP = Constants.cFalse Then AddToList(ErrorList, Constants.cSAPAIIErrorNoEPAddr)
         If FoundRE = Constants.cFalse Then AddToList(ErrorList, Constants.cSAPAIIErrorNoREAddr)

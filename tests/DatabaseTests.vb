@@ -18,12 +18,12 @@ Public Class DatabaseTests
 
     <Fact>
     Public Sub ProductIsFoundByItsGTIN14AndAnUnknownOneGivesNothing()
-        Dim product = mDb.LookupProduct("10614141000026")
+        Dim product = mDb.LookupProduct("00614141000029")
         Assert.Equal("100003", product.ProductId)
         Assert.Equal("High chair", product.Description)
         Assert.True(product.InvertLabel)
         Assert.Equal(2, product.CasePackQty)
-        Assert.Null(mDb.LookupProduct("10614141999999"))
+        Assert.Null(mDb.LookupProduct("00614141999994"))
     End Sub
 
     <Fact>

@@ -13,6 +13,7 @@ Public MustInherit Class HostsFixture
     Private ReadOnly mHosts As Process
 
     Protected Sub New(ByVal hostNames As String, ByVal port As Integer)
+        AppStartup.gLogFolder = Path.Combine(Path.GetTempPath(), "ov-test-logs") & Path.DirectorySeparatorChar
         Dim exe = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/Hosts/bin/Debug/net48/Hosts.exe"))
         mHosts = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & hostNames) With {
             .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
@@ -32,7 +33,14 @@ Public MustInherit Class HostsFixture
     ''' <summary>The lines the hosts printed.</summary>
     Public ReadOnly Output As New Concurrent.ConcurrentQueue(Of String)
 
+    ''' <summary>Types a command on the hosts' console.</summary>
+    Public Sub Command(ByVal line As String)
+        mHosts.StandardInput.WriteLine(line)
+        mHosts.StandardInput.Flush()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
+        If mHosts.HasExited Then Return
         mHosts.Kill()
         mHosts.WaitForExit()
     End Sub
@@ -44,7 +52,17 @@ Public Class SqlHostFixture
 
     Public Sub New()
         MyBase.New("sql", 1433)
-        AppStartup.gLogFolder = Path.Combine(Path.GetTempPath(), "ov-test-logs") & Path.DirectorySeparatorChar
+    End Sub
+
+End Class
+
+Public Class SapHostFixture
+    Inherits HostsFixture
+
+    Public Sub New()
+        MyBase.New("sap", 8002)
+        Global.Holders.SettingsModule.Settings.SAPAIIServer = "127.0.0.1"
+        Global.Holders.SettingsModule.Settings.SAPAIIPort = 8002
     End Sub
 
 End Class

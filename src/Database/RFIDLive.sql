@@ -1,7 +1,7 @@
 -- RFIDLive: the station's products, label templates, carriers, shipping counts, tag status and
 -- SAP post/reply log (setting DBConnectionString). Statements are separated by GO lines.
--- Seeded products (GTIN-14, product id): 80614141123458 100001, 10614141000019 100002,
--- 10614141000026 100003, 10614141000033 100004. BU partner 0000100001 (ship-to of the deliveries).
+-- Seeded products (GTIN-14, product id; the SAP stand-in's deliveries carry their EAN-13s): 00614141123452 100001, 00614141000012 100002,
+-- 00614141000029 100003, 00614141000036 100004. BU partner 0000100001 (ship-to of the deliveries).
 
 CREATE TABLE Products (GTIN14 VARCHAR(14) NOT NULL PRIMARY KEY, ProductId VARCHAR(18) NOT NULL, Description VARCHAR(40) NOT NULL,
     InvertLabel BIT NOT NULL, MaxPerPallet INT NOT NULL, RFIDEnabled BIT NOT NULL, IsAKit BIT NOT NULL, CasePackQty INT NOT NULL);
@@ -49,10 +49,10 @@ GO
 CREATE PROCEDURE sp_LookupDeclaredValue @BUPartner VARCHAR(10), @ProductID VARCHAR(18) AS
 SELECT DeclaredValue FROM DeclaredValues WHERE BUPartner = @BUPartner AND ProductId = @ProductID
 GO
-INSERT INTO Products VALUES ('80614141123458', '100001', 'Stroller, city', 0, 40, 1, 0, 1);
-INSERT INTO Products VALUES ('10614141000019', '100002', 'Car seat, infant', 0, 48, 1, 0, 1);
-INSERT INTO Products VALUES ('10614141000026', '100003', 'High chair', 1, 30, 1, 0, 2);
-INSERT INTO Products VALUES ('10614141000033', '100004', 'Play yard, kit', 0, 24, 1, 1, 1);
+INSERT INTO Products VALUES ('00614141123452', '100001', 'Stroller, city', 0, 40, 1, 0, 1);
+INSERT INTO Products VALUES ('00614141000012', '100002', 'Car seat, infant', 0, 48, 1, 0, 1);
+INSERT INTO Products VALUES ('00614141000029', '100003', 'High chair', 1, 30, 1, 0, 2);
+INSERT INTO Products VALUES ('00614141000036', '100004', 'Play yard, kit', 0, 24, 1, 1, 1);
 INSERT INTO Shippers VALUES ('0000100001', 'ACME STORES');
 INSERT INTO BUPartners VALUES ('0000100001', 0);
 INSERT INTO DeclaredValues VALUES ('0000100001', '100001', 180);

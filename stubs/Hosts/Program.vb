@@ -7,17 +7,29 @@ Module Program
 
     Private ReadOnly ConsoleLock As New Object
 
+    ''' <summary>Console commands, by their first word; each host adds its own.</summary>
+    Public ReadOnly Commands As New Dictionary(Of String, Action(Of String()))(StringComparer.OrdinalIgnoreCase)
+
     Sub Main(ByVal args() As String)
-        Dim names As String() = If(args.Length = 0, New String() {"sql"}, args)
+        Dim names As String() = If(args.Length = 0, New String() {"sql", "sap"}, args)
         For Each name In names
             Select Case name.ToLowerInvariant()
                 Case "sql" : SqlServerHost.Start()
+                Case "sap" : SapHost.Start()
                 Case Else : Log("hosts", "unknown host " & name)
             End Select
         Next
         Dim line As String = Console.ReadLine()
         While line IsNot Nothing
-            If line.Trim() <> "" Then Log("hosts", "unknown command " & line)
+            Dim words As String() = line.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+            If words.Length > 0 Then
+                If Commands.ContainsKey(words(0)) Then
+                    Commands(words(0))(words.Skip(1).ToArray())
+                    Log("hosts", "done: " & line)
+                Else
+                    Log("hosts", "unknown command " & line)
+                End If
+            End If
             line = Console.ReadLine()
         End While
         Thread.Sleep(Timeout.Infinite)
