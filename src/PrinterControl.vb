@@ -219,7 +219,7 @@ Public Class PrinterControl
                                 ' The queue count is the fifth comma-separated field of the status
                                 ' reply. A reply with fewer fields throws and is handled by the
                                 ' catch below.
-                                _QueueCount = CInt(Status.Replace("", "").Split(","c)(4))
+                                _QueueCount = CInt(Status.Split(","c)(4))
                             Catch ex As Exception
                                 ' Any reply that cannot be parsed counts as a lost connection, so
                                 ' the queue count drops to 0 along with it.
@@ -345,7 +345,7 @@ Public Class PrinterControl
 
     Private Sub _SendCancel()
         If Not IsConnected Then Exit Sub
-        SendLabelFormat("")
+        SendLabelFormat("~JA")
     End Sub
 
     Private Sub _EventPQJobComplete(ByVal sender As ZebraComm)

@@ -18,4 +18,7 @@ Public Enum RFIDProtocol As Integer
     EPCGen2 = 2
     ISO180006B = 3
     Unknown = 4
+    GEN2 = EPCGen2
+    IPX256 = 5
+    IPX64 = 6
 End Enum

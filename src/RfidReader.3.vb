@@ -202,6 +202,7 @@ Partial Public Class RfidReader
                     End If
                     If parser.Record.Payload.Count = parser.Length Then
                         DispatchMessage(parser.Record)
+                        parser = New FrameParser()
                     End If
 
                 Case Else

@@ -1,5 +1,5 @@
 Imports System.Net.Sockets
-Imports NorthernApex.Protocol.Reader.XR400Protocol
+Imports RenleTro.Protocol.Reader.XR400Protocol
 
 Partial Public Class RfidReader
 
@@ -29,7 +29,7 @@ Partial Public Class RfidReader
     ''' Reader codes run from 20220 to 20292 in steps of 4. Any other value is reported as
     ''' "Undefined error: n".
     ''' </summary>
-    Private ReadOnly Property ReaderErrorMsg(ByVal ErrCode As Long) As String
+    Default Friend ReadOnly Property ReaderErrorMsg(ByVal ErrCode As Long) As String
         Get
             Select Case ErrCode
                 Case 20220
@@ -266,7 +266,7 @@ Partial Public Class RfidReader
         ' Emptied so the Dequeue below takes this command's reply and not an older packet.
         _outgoingQueue.Clear()
 
-        _isBusy2 = False
+        _isBusy2 = True
 
         If SendCommand(cmd_buffer) Then
 
@@ -279,7 +279,7 @@ Partial Public Class RfidReader
 
                     ' The first four bytes of the payload are read as an Int32 in machine byte
                     ' order.
-                    _lastError = BitConverter.ToInt32(result.Payload, 0)
+                    _lastError = BitConverter.ToInt32(result.Payload.ToArray(), 0)
 
                 Else
 
@@ -295,7 +295,7 @@ Partial Public Class RfidReader
 
         End If
 
-        _isBusy2 = True
+        _isBusy2 = False
 
         Return commandSuccess
 

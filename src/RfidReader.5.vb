@@ -8,15 +8,31 @@ Partial Public Class RfidReader
 #Region "XR400 Proprietary Commands"
 
 #Region "Fields"
+    Private Const XR400ErrorMsgNotConnected As String = "The reader is not connected."
+    Private Const MtdErrTimeOut As String = "The reader did not answer in time."
+    ' A command block: command, block length, then the command's two arguments.
+    Private Const eCmndBlkCmndIdx As Integer = 0
+    Private Const eCmndBlkLength As Integer = 1
+    Private Const coGetParameterBlockAntennaID As Integer = 2
+    Private Const coOutputPinsIdx As Integer = 2
+    Private Const coOutputPinLevelsIdx As Integer = 3
+    ' A reply's Quality has the error flag in bit 7; its payload is the length, type and Quality
+    ' bytes, then the reply's data.
+    Private Const eRspnsStatusIdx As Integer = 7
+    Private Const rvStsPass As Byte = 1
+    Private Const rvResponseErrorIdx As Integer = 3
+    Private Const rvGetParameterBlockPowerLevelIdx As Integer = 3
+    Private Const rvGetParameterBlockEnvironmentIdx As Integer = 4
+    Private Const rvGetParameterBlockTagProtocolIdx As Integer = 5
+    Private Const rvGetParameterBlockWritePowerLevelIdx As Integer = 6
 #End Region
 
 #Region "Get XR400 Parameter Block"
 #Region "Defaults"
     ''' <summary>
-    ''' Used as the WaitOne timeout. Zero makes the wait test the event without blocking, so only a
-    ''' reply already signalled is seen.
+    ''' Used as the WaitOne timeout, in milliseconds.
     ''' </summary>
-    Private Const GetParameterBlockDfltDivideTime As Integer = 0
+    Private Const GetParameterBlockDfltDivideTime As Integer = 2000
 #End Region
 
 #Region "Enumerations"
@@ -37,10 +53,10 @@ Partial Public Class RfidReader
     ''' <summary>
     ''' Fills the ByRef outputs only when a reply without the error status arrives. On a failed
     ''' send, a timeout or an error reply they keep the caller's values and the result stays
-    ''' cSuccess.
+    ''' cFail.
     ''' </summary>
     Public Function GetParameterBlock(ByVal Antenna As Antenna, ByRef PowerLevel As Integer, ByRef Environment As Integer, ByRef TagProtocol As Integer, ByRef WritePower As Integer) As Boolean
-        Dim Parameters As Boolean = cSuccess
+        Dim Parameters As Boolean = cFail
         Dim lResponse As Packet, lCommandBlock(3) As Byte
 
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
@@ -69,7 +85,7 @@ Partial Public Class RfidReader
                     Environment = lResponse.Payload(rvGetParameterBlockEnvironmentIdx)
                     TagProtocol = lResponse.Payload(rvGetParameterBlockTagProtocolIdx)
                     WritePower = lResponse.Payload(rvGetParameterBlockWritePowerLevelIdx)
-                    Parameters = cFail
+                    Parameters = cSuccess
                 End If
             Else
                 ' A timeout is traced, but a failed send returns without any trace.
@@ -97,10 +113,10 @@ Partial Public Class RfidReader
 #Region "Method"
     ''' <summary>
     ''' Both arrays are replaced before the send, so after a timeout or error reply they are all
-    ''' False. Index 0 is never set, and antennas are 1 to 8.
+    ''' False. Antennas 1 to 8 are at indexes 0 to 7.
     ''' </summary>
     Public Function GetAntennaStatus(ByRef AntStatus As Boolean(), ByRef AntComb As Boolean()) As Boolean
-        Dim Antstatuss As Boolean = cSuccess
+        Dim Antstatuss As Boolean = cFail
         Dim lResponse As Packet, lCommandBlock(3) As Byte
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
         ' No antenna byte is set here, so the unset block bytes stay zero.
@@ -144,8 +160,11 @@ Partial Public Class RfidReader
                     AntStatus(6) = (CByte(lResponse.Payload(3) >> 4) And 4) = 4
                     AntStatus(7) = (CByte(lResponse.Payload(3)) And 8) = 8
                     AntStatus(8) = (CByte(lResponse.Payload(3) >> 4) And 8) = 8
+                    ' Callers index antenna 1 at 0.
+                    AntStatus = AntStatus.Skip(1).ToArray()
+                    AntComb = AntComb.Skip(1).ToArray()
 
-                    Antstatuss = cFail
+                    Antstatuss = cSuccess
                 End If
             Else
                 Call Trace.WriteLine(MtdErrTimeOut)
@@ -180,7 +199,7 @@ Partial Public Class RfidReader
     Public Function getIO(ByRef InputPins As Byte, ByRef OutputPins As Byte) As Boolean
         Dim lCommandBlock(3) As Byte
         Dim lResponse As Packet
-        getIO = cSuccess
+        getIO = cFail
 
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
         ' Only the command and length bytes are set, so the antenna byte stays zero.
@@ -207,7 +226,7 @@ Partial Public Class RfidReader
                     'If there were no errors, pass back the reply
                     InputPins = CByte(lResponse.Payload(2))
                     OutputPins = CByte(lResponse.Payload(3))
-                    getIO = cFail
+                    getIO = cSuccess
                 End If
             Else
                 Call Trace.WriteLine(MtdErrTimeOut)
@@ -228,7 +247,7 @@ Partial Public Class RfidReader
     Public Function setOutput(ByVal OutputPins As Byte, ByVal OutputPinLevels As Byte) As Boolean
         Dim lCommandBlock(3) As Byte
         Dim lResponse As Packet
-        setOutput = cSuccess
+        setOutput = cFail
 
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
         lCommandBlock(eCmndBlkCmndIdx) = coParameterBlock.Set_Register  'Set Parameter Block = L0 Spec Page 6 & L2 Spec Page 18
@@ -254,7 +273,7 @@ Partial Public Class RfidReader
                     _lastError = lResponse.Payload(rvResponseErrorIdx)
                 Else
                     'If there were no errors, return success
-                    setOutput = cFail
+                    setOutput = cSuccess
                 End If
             Else
                 Call Trace.WriteLine(MtdErrTimeOut)

@@ -9,11 +9,14 @@ Partial Public Class RfidReader
 		CLASS0 = &H1
 		CLASS1 = &H2
 		GEN2 = &H4
+		TyPe2Rfid = GEN2
 	End Enum
 
 	Public Enum TagLength As Byte
 		BIT_64 = 0
 		BIT_96 = 16
+		LARGE = BIT_96
+		SMALL = BIT_64
 	End Enum
 
 	<Flags()> _
@@ -38,6 +41,18 @@ Partial Public Class RfidReader
 		''' the 4-byte kill code; test the 4-byte value first.
 		''' </summary>
 		WRITE_KILLCODE_4BYTE = &HC
+		WRITE_NO_DATA = WRITE_ID
+		WRITE_DATA_VERIFY_ID_AND_DATA = WRITE_ID Or WRITE_DATA
+		WRITE_DATA_NO_VERIFY_ID = WRITE_DATA
+	End Enum
+
+	''' <summary>
+	''' LastStatusCode values. A field read that finds no tag leaves the status at NoTag (no
+	''' error); the codes of the reader's error replies start at Initialization.
+	''' </summary>
+	Public Enum StatusCodes
+		NoTag = 0
+		Initialization = 1
 	End Enum
 
 	Private Enum ReaderCommand As Byte

@@ -1,4 +1,5 @@
 Imports RenleTro
+Imports RenleTro.Protocol.Reader.XR400Protocol
 
 Public Class XR400Control
 
@@ -50,7 +51,28 @@ Public Class XR400Control
         AutoScanning = 8
         Stopped = 254
         Errored = 255
+        TagRead = ReadFullField
+        TagWrite = 9
+        SystemFunctions = Initializing
+        Shutdown = Stopped
     End Enum
+
+    ' The reader model and its read trigger and filter, as the program creates the control.
+    Public Enum TagType
+        XR400
+    End Enum
+    Public Enum ReadTriggerControl
+        Off
+    End Enum
+    Public Enum FilterControl
+        Off
+    End Enum
+    Public Enum TagLimitModes
+        Unlimited
+    End Enum
+
+    ''' <summary>How many tags one field read may report; Unlimited is the only mode.</summary>
+    Public Property TagLimit As TagLimitModes = TagLimitModes.Unlimited
 
 
     ''' <summary>
@@ -154,6 +176,9 @@ Public Class XR400Control
         mPort = Port
         mName = Name
     End Sub
+    Sub New(ByVal IPAddress As String, ByVal Port As Integer, ByVal Model As TagType, ByVal Trigger As ReadTriggerControl, ByVal Filter As FilterControl)
+        Me.New(IPAddress, Port, Model.ToString())
+    End Sub
     Sub New(ByVal IPAddress As String, ByVal Port As Integer, _
             ByVal UserName As String, ByVal Password As String, _
             ByVal Name As String)
@@ -175,6 +200,7 @@ Public Class XR400Control
         If mIsRunning Then Exit Sub
         If mTaskQueue Is Nothing Then mTaskQueue = New Queue(Of ThreadTask)
         mTaskQueue.Enqueue(StartTask)
+        mEnablingThread.Reset()
         mThread = New Threading.Thread(AddressOf Me.tsk_run)
         mThread.Name = "Verify - " & mName
         mThread.Start()
@@ -315,32 +341,32 @@ Public Class XR400Control
                 mXR400.ActiveAntenna = Antenna.Antenna1
             Else
                 'One or more antennas bad...  Set them
-                lRB = mXR400.SetParameterBlock(Antenna.Antenna1, CType(99, Byte), CType(0, Byte), CByte(12), RfidReader.TagType.TyPe2Rfid, CByte(2))
+                lRB = mXR400.SetParameterBlock(Antenna1bit, CType(99, Byte), CType(0, Byte), CByte(12), RfidReader.TagType.TyPe2Rfid, CByte(2))
                 If ant(0) Then
                     'Set 1 if good
                     If lRB Then
-                        lRB = mXR400.SetParameterBlock(Antenna.Antenna1, mAntennaConfiguration)
+                        lRB = mXR400.SetParameterBlock(Antenna1bit, mAntennaConfiguration)
                         mXR400.ActiveAntenna = Antenna.Antenna1
                     End If
                 End If
                 If ant(1) Then
                     'Set 2 if good
                     If lRB Then
-                        lRB = mXR400.SetParameterBlock(Antenna.Antenna2, mAntennaConfiguration)
+                        lRB = mXR400.SetParameterBlock(Antenna2bit, mAntennaConfiguration)
                         mXR400.ActiveAntenna = Antenna.Antenna2
                     End If
                 End If
                 If ant(2) Then
                     'Set 3 if good
                     If lRB Then
-                        lRB = mXR400.SetParameterBlock(Antenna.Antenna3, mAntennaConfiguration)
+                        lRB = mXR400.SetParameterBlock(Antenna3bit, mAntennaConfiguration)
                         mXR400.ActiveAntenna = Antenna.Antenna3
                     End If
                 End If
                 If ant(3) Then
                     'Set 4 if good
                     If lRB Then
-                        lRB = mXR400.SetParameterBlock(Antenna.Antenna4, mAntennaConfiguration)
+                        lRB = mXR400.SetParameterBlock(Antenna4bit, mAntennaConfiguration)
                         mXR400.ActiveAntenna = Antenna.Antenna4
                     End If
                 End If
@@ -525,4 +551,15 @@ Public Class XR400Control
         RaiseEvent InputLevelChange(Me, InputLevel)
     End Sub
 
+End Class
+
+''' <summary>
+''' The reader's web interface answered a request with an error; the message is its reply.
+''' </summary>
+Public Class XR400Exception
+    Inherits Exception
+
+    Public Sub New(ByVal Message As String)
+        MyBase.New(Message)
+    End Sub
 End Class

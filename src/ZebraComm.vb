@@ -58,9 +58,11 @@ Public Class ZebraComm
 			If sp.IsOpen Then
 				sp.Close()
 			End If
+			RemoveHandler sp.DataReceived, AddressOf SerialDataReceivedEventHandler
 			AddHandler sp.DataReceived, AddressOf SerialDataReceivedEventHandler
 			Try
 				sp.Open()
+				StartReceivePolling()
 			Catch ex As Exception
 			End Try
 			isOn = True
@@ -72,13 +74,32 @@ Public Class ZebraComm
 				sp.Close()
 			End If
 			SetPortConfig(PortName, BaudRate, Parity, DataBits, StopBits, Handshake)
+			RemoveHandler sp.DataReceived, AddressOf SerialDataReceivedEventHandler
 			AddHandler sp.DataReceived, AddressOf SerialDataReceivedEventHandler
 			Try
 				sp.Open()
+				StartReceivePolling()
 			Catch ex As Exception
 			End Try
 			isOn = True
 		End SyncLock
+	End Sub
+	Private pollThread As Thread
+	' Mono's SerialPort never raises DataReceived, so under Mono a thread watches for received
+	' bytes while the port is open and runs the same handler.
+	Private Sub StartReceivePolling()
+		If Type.GetType("Mono.Runtime") Is Nothing Then Return
+		Dim port As SerialPort = sp
+		pollThread = New Thread(Sub()
+									While port.IsOpen AndAlso Thread.CurrentThread Is pollThread
+										Try
+											If port.BytesToRead > 0 Then SerialDataReceivedEventHandler(port, Nothing)
+										Catch ex As Exception
+										End Try
+										Thread.Sleep(20)
+									End While
+								End Sub) With {.IsBackground = True}
+		pollThread.Start()
 	End Sub
 	Public Sub Close()
 		If sp.IsOpen Then
@@ -234,16 +255,20 @@ Public Class ZebraComm
 						EnqueueReply(strLine)
 					End If
 					strLineBuffer = Nothing
-				' Inside a line, '0' and '1' are ordinary text. Outside a line, they end the
-				' unframed status text and run the job-complete check. The '0' or '1' itself is
-				' not kept.
+				' Inside a line, '0' and '1' are ordinary text. Outside a line, they are part of the
+				' unframed status text until it holds a whole job-complete message (14 characters:
+				' two, then two more, then "###1d1B0AR"); then the digit ends it and runs the
+				' job-complete check, and is not kept.
 				Case &H30, &H31
 					If (strLineBuffer IsNot Nothing) Then
 						strLineBuffer.Append(Chr(b))
-					ElseIf (bytesPhotoData IsNot Nothing) Then
+					ElseIf (bytesPhotoData IsNot Nothing) AndAlso bytesPhotoData.Length >= 14 Then
 						printerStatus = bytesPhotoData.ToString()
 						bytesPhotoData = Nothing
 						PQJobCompleteReceived(printerStatus) 'Job completion received
+					Else
+						If (bytesPhotoData Is Nothing) Then bytesPhotoData = New System.Text.StringBuilder
+						bytesPhotoData.Append(Chr(b))
 					End If
 				Case &H20 To &H7F
 					If (strLineBuffer IsNot Nothing) Then
@@ -279,7 +304,7 @@ Public Class ZebraComm
 				AppStartup.WriteLogEntry("PQ Job Incomplete " & completeStatusString.ToString())
 				Return
 			End If
-			If String.Compare(completeStatusString.Substring(4, 9), "###1d1B0AR", True) = 0 Then
+			If String.Compare(completeStatusString.Substring(4, 10), "###1d1B0AR", True) = 0 Then
 				OnPQJobComplete()
 			Else
 				AppStartup.WriteLogEntry("PQ Job Incomplete " & completeStatusString.ToString())
@@ -317,12 +342,11 @@ Public Class ZebraComm
 				Return
 			End If
 			Try
-				Dim dir = "C:\OV_truck\" + " Device Diagnostics"
+				Dim dir = "C:\OV_truck\" + "Device Diagnostics"
 				Dim filePrefix As String = "BurnInTestLogs_"
 				Dim date_and_time = DateTime.Now
-				' "mm" is minutes, so writes from the same day with the same minute value append
-				' to one file.
-				Dim filename = (filePrefix & " " & date_and_time.ToString("yyyy-MM-dd mm") & ".txt")
+				' Writes from the same day append to one file.
+				Dim filename = (filePrefix & " " & date_and_time.ToString("yyyy-MM-dd") & ".txt")
 				Dim str As String = ""
 				Dim strbytes As String = ""
 				Dim strchars As String = ""

@@ -20,6 +20,12 @@ Public MustInherit Class HostsFixture
         AddHandler mHosts.OutputDataReceived, Sub(s, e) Output.Enqueue(e.Data)
         mHosts.BeginOutputReadLine()
         For attempt = 1 To 100
+            If port = 0 Then
+                ' A host without a port is ready once it has said where it listens.
+                If Output.Count > 0 Then Exit For
+                Thread.Sleep(100)
+                Continue For
+            End If
             Try
                 Using client As New TcpClient("127.0.0.1", port)
                     Exit For
@@ -41,6 +47,7 @@ Public MustInherit Class HostsFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If mHosts.HasExited Then Return
+        Process.Start("pkill", "-P " & mHosts.Id).WaitForExit()
         mHosts.Kill()
         mHosts.WaitForExit()
     End Sub
@@ -64,5 +71,32 @@ Public Class SapHostFixture
         Global.Holders.SettingsModule.Settings.SAPAIIServer = "127.0.0.1"
         Global.Holders.SettingsModule.Settings.SAPAIIPort = 8002
     End Sub
+
+End Class
+
+Public Class RfidHostFixture
+    Inherits HostsFixture
+
+    Public Sub New()
+        MyBase.New("rfid", 3000)
+    End Sub
+
+End Class
+
+Public Class PrinterHostFixture
+    Inherits HostsFixture
+
+    Public Sub New()
+        MyBase.New("printer", 0)
+        While Not Output.Any(Function(line) line IsNot Nothing AndAlso line.StartsWith("printer: direct"))
+            Thread.Sleep(100)
+        End While
+    End Sub
+
+    ''' <summary>The labels a stand-in printer has printed, in order.</summary>
+    Public Function Printed(ByVal printer As String) As String()
+        Dim folder = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/Hosts/bin/Debug/net48/printed", printer))
+        Return Directory.GetFiles(folder).OrderBy(Function(f) f).Select(Function(f) File.ReadAllText(f)).ToArray()
+    End Function
 
 End Class
