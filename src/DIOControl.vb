@@ -6,6 +6,25 @@ Imports System.Net
 Imports Holders
 
 Public Class DIOControl
+
+#Region " Constants "
+    Private Const COP_True As Boolean = True
+    Private Const COP_False As Boolean = False
+    ' Sixteen inputs (bits 0-15) and eight outputs (bits 0-7).
+    Private Const COP_MinInput As Integer = 0
+    Private Const COP_MaxInput As Integer = 15
+    Private Const COP_MinOutput As Integer = 0
+    Private Const COP_MaxOutput As Integer = 7
+    Private Const COP_OneBit As Integer = 1
+    Private Const COP_BitNumMask16 As Integer = &HF
+    Private Const COP_BitNumMask8 As Integer = &H7
+    Private Const COP_DefaultInputs As UInt16 = 0
+    Private Const COP_DefaultOutputs As Byte = 0
+    ' The run's two inputs (allow skip, auto advance) and the outputs' off value.
+    Public Const INPUT_PORT0 As UInt16 = 1
+    Public Const INPUT_PORT1 As UInt16 = 2
+    Public Const SWITCH_OFF As Byte = 0
+#End Region
 #Region " Class variables "
     ''' <summary>
     ''' Lock object to make class thread safe
@@ -234,9 +253,9 @@ Public Class DIOControl
 
         SyncLock m_Lock
             If State Then
-                m_OutNew = CType(m_OutNew And Not BitMask, Byte)
-            Else
                 m_OutNew = CType(m_OutNew Or BitMask, Byte)
+            Else
+                m_OutNew = CType(m_OutNew And Not BitMask, Byte)
             End If
         End SyncLock
     End Sub

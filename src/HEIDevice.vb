@@ -157,7 +157,7 @@ Public Class HEIDevice
             ' Null means no reply came back.
             If RetBuf Is Nothing Then Return False
 
-            RetCode = HeiProtocol.BytesToUInt16(RetBuf, HeiProtocol.CmdInfo.OFFSET_STS)
+            RetCode = HeiProtocol.BytesToUI16(RetBuf, HeiProtocol.CmdInfo.OFFSET_STS)
 
             ' A True return only means a reply arrived. Callers must check RetCode, because a
             ' failed status still returns True with a one-byte DataIn.
@@ -206,7 +206,7 @@ Public Class HEIDevice
             Dim RetBuf = SendReceive(CmdBuffer)
             If RetBuf Is Nothing Then Return False
 
-            RetCode = HeiProtocol.BytesToUInt16(RetBuf, HeiProtocol.CmdInfo.OFFSET_STS)
+            RetCode = HeiProtocol.BytesToUI16(RetBuf, HeiProtocol.CmdInfo.OFFSET_STS)
 
             If RetCode = HeiProtocol.RetCode.OK Then
                 Dim DataLen As Integer = RetBuf.Length - HeiProtocol.CmdInfo.DATA_OFFSET
@@ -255,7 +255,7 @@ Public Class HEIDevice
             Dim RetBuf = SendReceive(CmdBuffer)
             If RetBuf Is Nothing Then Return False
 
-            RetCode = HeiProtocol.BytesToUInt16(RetBuf, HeiProtocol.CmdInfo.OFFSET_STS)
+            RetCode = HeiProtocol.BytesToUI16(RetBuf, HeiProtocol.CmdInfo.OFFSET_STS)
 
             If RetCode = HeiProtocol.RetCode.OK Then
                 Dim DataLen As Integer = RetBuf.Length - HeiProtocol.CmdInfo.DATA_OFFSET
@@ -312,7 +312,7 @@ Public Class HEIDevice
         Dim RetCode As UInt16
         Try
             Dim SetupData(0 To 128) As Byte
-            If Not ReadSetupData(HeiProtocol.DataType.TYPE, RetCode, SetupData) Then Return Nothing
+            If Not ReadSetupData(HeiProtocol.DataType.TypeString, RetCode, SetupData) Then Return Nothing
             If RetCode <> HeiProtocol.RetCode.OK Then Return Nothing
 
             Return ByteArrayToString(SetupData)
@@ -325,7 +325,7 @@ Public Class HEIDevice
         Dim RetCode As UInt16
         Try
             Dim SetupData(0 To 128) As Byte
-            If Not ReadSetupData(HeiProtocol.DataType.NODENUM, RetCode, SetupData) Then Return 0
+            If Not ReadSetupData(HeiProtocol.DataType.NodeNumber, RetCode, SetupData) Then Return 0
             If RetCode <> HeiProtocol.RetCode.OK Then Return 0
 
             ' The node number comes from the first four bytes of the payload.

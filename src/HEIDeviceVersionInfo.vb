@@ -22,7 +22,7 @@ Public Class HEIDeviceVersion
     If ByteArray.Length - StartIndex > 2 Then
       Major = ByteArray(StartIndex)
       Minor = ByteArray(StartIndex + 1)
-      Build = ByteConverter.ToUInt16(ByteArray, StartIndex + 2)
+      Build = BitConverter.ToUInt16(ByteArray, StartIndex + 2)
     Else
       Major = 0
       Minor = 0

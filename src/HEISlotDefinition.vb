@@ -17,7 +17,7 @@ Public Class HEISlotDefinition
     nRead += 1
     ' A length byte of 255 means the real length follows as a 16-bit value.
     If len = 255 Then
-      len = ByteConverter.ToUInt16(data, nRead)
+      len = BitConverter.ToUInt16(data, nRead)
       nRead += 2
     End If
     ModuleType = data(nRead)

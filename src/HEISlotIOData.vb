@@ -9,8 +9,8 @@ Public Class HEISlotIOData
     Get
       ' Slot is input if the byte data format can be input.
       Select Case IODataFormat
-        ' Formats 0, 2, 5, 13 and 17 count as both input and output; 14 is input only.
-        Case 0, 2, 5, 13, 14, 17
+        ' Formats 0, 2, 5 and 13 count as both input and output; 14 is input only (17 is output only).
+        Case 0, 2, 5, 13, 14
           Return True
         Case Else
           Return False
@@ -47,7 +47,7 @@ Public Class HEISlotIOData
     nRead += 1
 
     If sz = 255 Then
-      sz = ByteConverter.ToUInt16(data, nRead)
+      sz = BitConverter.ToUInt16(data, nRead)
       nRead += 2
     End If
     ' Appends rather than replaces, so several IO blocks for one slot accumulate in IOData.
@@ -64,7 +64,7 @@ Public Class HEISlotIOData
     Dim tmp(8 + IOData.Length - 1) As Byte
 
     ndx = 0
-    tmp(ndx) = CByte(BeerHEIProtocol.HEIConfigBlockType.SlotModuleIOData)
+    tmp(ndx) = CByte(HeiProtocol.HEIConfigBlockType.SlotModuleIOData)
     ndx += 1
     ' SlotNum must be 0 or more, since the default -1 makes CByte throw. Numbers from 255 up take
     ' four bytes.
@@ -72,7 +72,7 @@ Public Class HEISlotIOData
       tmp(ndx) = CByte(SlotNum)
       ndx += 1
     Else
-      Array.Copy(ByteConverter.GetBytes(SlotNum), 0, tmp, ndx, 4)
+      Array.Copy(BitConverter.GetBytes(SlotNum), 0, tmp, ndx, 4)
       ndx += 4
     End If
 

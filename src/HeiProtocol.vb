@@ -176,9 +176,7 @@ Public Class HeiProtocol
                                 Array.Copy(DataBuff, &H24, SerNo, 0, SerNo.Length)
                                 Dim addrs(&H3) As Byte
                                 Array.Copy(DataBuff, &H10, addrs, 0, addrs.Length)
-                                ' If the serial bytes do not convert to a number, the exception
-                                ' empties the whole list.
-                                Dim dev As New HEIDevice(Convert.ToString(Convert.ToInt32(BytesToString(SerNo))), BytesToString(addrs))
+                                Dim dev As New HEIDevice(IPAddress.Parse(BytesToString(addrs)))
                                 retList.Add(dev)
                             End If
                         Case Else
@@ -260,7 +258,7 @@ Public Class HeiProtocol
                 End Select
             Loop Until (IOLengthErrorHit Or EndHit)
 
-            If EndHit Then Return Nothing
+            If IOLengthErrorHit Then Return Nothing
 
             Return slotArray
         Catch ex As Exception
@@ -325,7 +323,7 @@ Public Class HeiProtocol
                 End Select
             Loop Until (IOLengthErrorHit Or EndHit)
 
-            If EndHit Then Return Nothing
+            If IOLengthErrorHit Then Return Nothing
 
             Return slotArray
         Catch ex As Exception

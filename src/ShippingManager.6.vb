@@ -16,9 +16,8 @@ Partial Public Class ShippingManager
 #Region " Private Methods "
 
    Private Sub ClearOutputs()
-      ' Writes 255 (all eight bits set) to every output. It does nothing when no board is
-      ' attached.
-      If (Not _dioControl Is Nothing) Then _dioControl.SetAllOutputs(Convert.ToByte(&HFF))
+      ' Switches every output off. It does nothing when no board is attached.
+      If (Not _dioControl Is Nothing) Then _dioControl.SetAllOutputs(DIOControl.SWITCH_OFF)
    End Sub
 
 #Region " Event handlers "
@@ -31,7 +30,7 @@ Partial Public Class ShippingManager
       ' Exceptions are caught here so they do not propagate back into the I/O board's
       ' notification.
       Try
-         If (ChangedInputPortValue And DIOControl.INPUT_PORT0) <> DIOControl.INPUT_PORT0 Then
+         If (ChangedInputPortValue And DIOControl.INPUT_PORT0) = DIOControl.INPUT_PORT0 Then
             _allowSkip = (NewInputPortValue And DIOControl.INPUT_PORT0) = DIOControl.INPUT_PORT0
             If _allowSkip Then
                QueueEvent(ShipEventTypes.DoorClosed, Nothing)
@@ -40,7 +39,7 @@ Partial Public Class ShippingManager
             End If
          End If
 
-         If (ChangedInputPortValue And DIOControl.INPUT_PORT1) <> DIOControl.INPUT_PORT1 Then
+         If (ChangedInputPortValue And DIOControl.INPUT_PORT1) = DIOControl.INPUT_PORT1 Then
             _autoAdvance = (NewInputPortValue And DIOControl.INPUT_PORT1) = DIOControl.INPUT_PORT1
             If _autoAdvance Then
                QueueEvent(ShipEventTypes.VestStationLightBarrierBlocked, Nothing)

@@ -100,3 +100,12 @@ Public Class PrinterHostFixture
     End Function
 
 End Class
+
+Public Class DioHostFixture
+    Inherits HostsFixture
+
+    Public Sub New()
+        MyBase.New("dio", 0)
+    End Sub
+
+End Class

@@ -11,13 +11,14 @@ Module Program
     Public ReadOnly Commands As New Dictionary(Of String, Action(Of String()))(StringComparer.OrdinalIgnoreCase)
 
     Sub Main(ByVal args() As String)
-        Dim names As String() = If(args.Length = 0, New String() {"sql", "sap", "rfid", "printer"}, args)
+        Dim names As String() = If(args.Length = 0, New String() {"sql", "sap", "rfid", "printer", "dio"}, args)
         For Each name In names
             Select Case name.ToLowerInvariant()
                 Case "sql" : SqlServerHost.Start()
                 Case "sap" : SapHost.Start()
                 Case "rfid" : RfidReaderHost.Start()
                 Case "printer" : PrinterHost.Start()
+                Case "dio" : DioHost.Start()
                 Case Else : Log("hosts", "unknown host " & name)
             End Select
         Next

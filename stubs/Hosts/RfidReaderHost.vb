@@ -3,7 +3,7 @@
 ' real reader's numbers are hidden). It keeps each antenna's parameters as they are set, reports
 ' antennas 1 to 4 as connected, keeps four input and four output pins, and reports the tags that
 ' are presented on the console: "tag <24 or 16 hex digits> [antenna 1-4]" puts a tag in the field
-' for the reads of the next two seconds; "input <pin 1-4> on|off" sets an input pin; "drop" closes
+' for the reads of the next two seconds; "pin <1-4> on|off" sets an input pin; "drop" closes
 ' the program's connection.
 Imports System.IO
 Imports System.Net
@@ -39,7 +39,7 @@ Public Class RfidReaderHost
             mParameters(i) = New Byte(4) {}
         Next
         Program.Commands("tag") = AddressOf PresentTag
-        Program.Commands("input") = AddressOf SetInput
+        Program.Commands("pin") = AddressOf SetInput
         Program.Commands("drop") = Sub(args) Drop()
         Dim listener As New TcpListener(IPAddress.Loopback, Port)
         listener.Start()
