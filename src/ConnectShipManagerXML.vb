@@ -89,7 +89,7 @@ Public Class ConnectShipManagerXML
         Dim ErrorMessage As String = Nothing
 
         'Do it
-        Return PGClient.ExecuteTransaction(EmbeddedStringReader.ReadString(182), ErrorMessage, False)
+        Return PGClient.ExecuteTransaction(EmbeddedStringReader.ReadString(182), ErrorMessage)
 
     End Function 'Test
 
@@ -167,7 +167,7 @@ Public Class ConnectShipManagerXML
             Dim ErrorMessage As String = Nothing
             ' ErrorMessage receives the server response text on success. It is saved and
             ' parsed as the response body below.
-            Status = PGClient.ExecuteTransaction(ShipXML, ErrorMessage, True)
+            Status = PGClient.ExecuteTransaction(ShipXML, ErrorMessage)
 
             If Not (Status) Then
 
@@ -327,7 +327,7 @@ Public Class ConnectShipManagerXML
             Dim ErrorMessage As String = Nothing
             ' On success ErrorMessage holds the void response text, which is saved and parsed
             ' below.
-            Status = PGClient.ExecuteTransaction(VoidXML, ErrorMessage, True)
+            Status = PGClient.ExecuteTransaction(VoidXML, ErrorMessage)
 
             If Not (Status) Then
 

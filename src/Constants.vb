@@ -58,6 +58,11 @@ Public Module Constants
     Public Const cSAPAIIErrorEmptyVGBELInLIPS As String = "LIPS row {0} has no reference document."
     Public Const cSAPAIIErrorEmptyEAN11InLIPS As String = "LIPS row {0} has no EAN."
 
+    ' The shipper that drop-ship orders are shipped under, and the folder where their labels are
+    ' kept.
+    Public Const BRIRONO As String = "BRIRONO"
+    Public ReadOnly LabelFolder As String = IO.Path.Combine(Application.StartupPath, "Labels")
+
     ''' <summary>
     ''' Writes the settings to the program's configuration file.
     ''' </summary>

@@ -4,6 +4,7 @@ Imports Xunit
 
 ' DBManager and DBManager2 as the program calls them, against the SQL Server stand-in and the
 ' schema and seed data in src/Database.
+<Collection("sql")>
 Public Class DatabaseTests
     Implements IClassFixture(Of SqlHostFixture)
 
@@ -12,7 +13,9 @@ Public Class DatabaseTests
     Private ReadOnly mDb As DBManager = DBManager.GetInstance()
 
     Public Sub New(ByVal hosts As SqlHostFixture)
-        If Not mDb.IsOpen Then mDb.OpenDatabase(RFIDLive, 30)
+        ' Connections pooled to an earlier class's SQL stand-in are gone with it.
+        System.Data.SqlClient.SqlConnection.ClearAllPools()
+        mDb.OpenDatabase(RFIDLive, 30)
         Assert.True(mDb.IsOpen)
     End Sub
 

@@ -109,3 +109,13 @@ Public Class DioHostFixture
     End Sub
 
 End Class
+
+Public Class DropShipHostFixture
+    Inherits HostsFixture
+
+    Public Sub New()
+        MyBase.New("sql connectship", 8003)
+        Global.Holders.SettingsModule.Settings.ProgisticsServer = "127.0.0.1"
+    End Sub
+
+End Class

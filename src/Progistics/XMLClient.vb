@@ -25,6 +25,11 @@ Public Class XmlClient
   Private c_sLastExecuteErrMsg As String
   Private c_tsLastExecuteElapsedTimespan As TimeSpan
 
+  Sub New(ByVal HostNameOrIPAdrs As String, ByVal PortNumber As Integer)
+    Me.HostNameOrIPAdrs = HostNameOrIPAdrs
+    Me.PortNumber = PortNumber
+  End Sub
+
   ReadOnly Property Uri() As String
     Get
       Return c_sUri
@@ -124,7 +129,6 @@ Public Class XmlClient
         Else
           .KeepAlive = False
         End If
-        .Connection = CONNECTION_CLOSE
       End With
 
       'Get the request stream and write the data to it

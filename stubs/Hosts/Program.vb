@@ -11,7 +11,7 @@ Module Program
     Public ReadOnly Commands As New Dictionary(Of String, Action(Of String()))(StringComparer.OrdinalIgnoreCase)
 
     Sub Main(ByVal args() As String)
-        Dim names As String() = If(args.Length = 0, New String() {"sql", "sap", "rfid", "printer", "dio"}, args)
+        Dim names As String() = If(args.Length = 0, New String() {"sql", "sap", "rfid", "printer", "dio", "connectship"}, args)
         For Each name In names
             Select Case name.ToLowerInvariant()
                 Case "sql" : SqlServerHost.Start()
@@ -19,6 +19,7 @@ Module Program
                 Case "rfid" : RfidReaderHost.Start()
                 Case "printer" : PrinterHost.Start()
                 Case "dio" : DioHost.Start()
+                Case "connectship" : ConnectShipHost.Start()
                 Case Else : Log("hosts", "unknown host " & name)
             End Select
         Next
