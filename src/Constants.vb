@@ -58,6 +58,18 @@ Public Module Constants
     Public Const cSAPAIIErrorEmptyVGBELInLIPS As String = "LIPS row {0} has no reference document."
     Public Const cSAPAIIErrorEmptyEAN11InLIPS As String = "LIPS row {0} has no EAN."
 
+    ' Label printing (ShippingManager): both the printed and the kept copy of a shipping label
+    ' use the carrier's label when the order has one; the department whose labels go to the
+    ' direct-ship printer; the line separator between kept labels.
+    Public Const EMULATE_ZEBRA As Boolean = True
+    Public Const USE_THERMAL_4x3_LABELS As Boolean = True
+    Public Const FIEDLER_CODE As String = "FIEDLER"
+    Public Const CRLF As String = vbCrLf
+
+    ' SAP AII message numbers: the first one, and the reply that confirms goods issue.
+    Public Const SAPMessageNum1 As Integer = 1
+    Public Const MsgNumberGoodsIssuedToCustomer As Integer = 999
+
     ' The shipper that drop-ship orders are shipped under, and the folder where their labels are
     ' kept.
     Public Const BRIRONO As String = "BRIRONO"
@@ -78,4 +90,11 @@ End Module
 Public NotInheritable Class SAPOrderCmds
     ''' <summary>Completes a delivery in SAP although not all of its cartons were shipped.</summary>
     Public Const FORCECOMPLETE As String = "FORCECOMPLETE"
+End Class
+
+''' <summary>
+''' SAP distribution channels that route labels differently.
+''' </summary>
+Public NotInheritable Class DistributionChannels
+    Public Const WALMART As String = "03"
 End Class

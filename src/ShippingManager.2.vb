@@ -9,6 +9,7 @@ Partial Public Class ShippingManager
 #Region "Private Members"
 
   ' Event Processing Members
+  Private Const ClassId As String = "ShippingManager"
 
 #End Region
 

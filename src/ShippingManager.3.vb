@@ -119,7 +119,7 @@ Partial Public Class ShippingManager
         _autoScanActive = EmbeddedDataReader.ReadInt32(18248) <> 0
         packageDetail = _currentRun.LastMatched
         _scanner.AutoScanning = EmbeddedDataReader.ReadInt32(18252) <> 0
-        _currentRun.PendingQueue.Add(packageDetail)
+        _currentRun.PendingQueue.Enqueue(packageDetail)
         LogPackageDetail("ProcessTagEvent", packageDetail)
         AdvancePackage()
 
@@ -193,7 +193,7 @@ Partial Public Class ShippingManager
         ' the confirmation, and the package is still logged and processed.
         _currentRun.QuaternaryPackage = Nothing
         packageDetail.LineItem.IncrementLabeledQty()
-        _currentRun.SecondaryQueue.Add(packageDetail)
+        _currentRun.SecondaryQueue.Enqueue(packageDetail)
 
         deliveryItems = Nothing
         errText = Nothing

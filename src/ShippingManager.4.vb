@@ -1,7 +1,7 @@
 Option Strict On
 
 Imports System.Text.RegularExpressions
-Imports SAPAIIControl
+Imports Outbound_Verify.SAPAIIControl
 
 Partial Public Class ShippingManager
 
@@ -253,13 +253,30 @@ Partial Public Class ShippingManager
     End Sub
     Private Sub RaiseStatusChanged()
         ' The local copy keeps the handler from becoming Nothing between the check and the invoke.
-        Dim handler As ShippingManager.StatusChangeDelegate = _statusChangeHandler
-        If handler IsNot Nothing Then
-            handler.Invoke(Me)
-        End If
+        RaiseEvent StatusChange(Me)
     End Sub
 #End Region
 
 #End Region
+
+End Class
+
+Partial Public Class ShippingManager
+
+    ''' <summary>
+    ''' Brings an order's line items up to the quantities SAP has already recorded for its
+    ''' delivery (the document items' actual quantities).
+    ''' </summary>
+    Public Shared Sub amendWithSAPData(ByVal AllOrders As List(Of DataTypes.OrderDetail), ByVal Order As DataTypes.OrderDetail)
+        Dim deliveryItems As List(Of DataTypes.DeliveryItem) = Nothing
+        Dim errText As String = Nothing
+        If Not SAPDelivery.GetInstance().GetDocumentItems(Order.DelDoc.DocNum, deliveryItems, errText) Then Return
+        If deliveryItems.Count <> Order.LineItems.Count Then Return
+        For index As Integer = 0 To deliveryItems.Count - 1
+            If Order.LineItems(index).CurrentQty <> deliveryItems(index).ActQty Then
+                Order.LineItems(index).UpdateSAPUPdatedQty(deliveryItems(index).ActQty)
+            End If
+        Next
+    End Sub
 
 End Class

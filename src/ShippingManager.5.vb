@@ -39,7 +39,7 @@ Partial Public Class ShippingManager
 
                             Me.LogInfo("PrintLabel", "Generate Direct Ship label on Oki.")
                             Me._primaryPrinter.SendLabelFormat(pack.GetShippingLabelFormat(EMULATE_ZEBRA))
-                            label = pack.GetShippingLabelFormat(USE_THERMAL_4x3_LABELS)
+                            label = pack.GetShippingLabelFormatAsString(USE_THERMAL_4x3_LABELS)
                             Me._lastOrderRef = label
 
                             ' Without a dual-headed printer, the auxiliary printer gets a blank
@@ -48,12 +48,12 @@ Partial Public Class ShippingManager
                             If (SettingsModule.Settings.UseDualHeadedPrinter) Then
                                 Me.LogInfo("PrintLabel", "Generate Packing List on Zebra.")
                                 Me._auxiliaryPrinter.SendLabelFormat(pack.GetPackingLabelFormat())
-                                label = label & CRLF & pack.GetPackingLabelFormat()
-                                Me._auxiliaryLabel = pack.GetPackingLabelFormat()
+                                label = label & CRLF & Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
+                                Me._auxiliaryLabel = Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
 
                             ElseIf (Me._auxiliaryPrinter IsNot Nothing) Then
                                 Me._auxiliaryPrinter.SendLabelFormat(blankLabel)
-                                Me._auxiliaryLabel = pack.GetPackingLabelFormat()
+                                Me._auxiliaryLabel = Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
                             End If
 
                         End If
@@ -77,29 +77,29 @@ Partial Public Class ShippingManager
                     Me.LogInfo("PrintLabel", "Generate Direct Ship label on Oki.")
                     Me._primaryPrinter.SendLabelFormat(pack.GetShippingLabelFormat(EMULATE_ZEBRA))
 
-                    Me._lastOrderRef = pack.GetShippingLabelFormat(USE_THERMAL_4x3_LABELS)
-                    label = pack.GetShippingLabelFormat(USE_THERMAL_4x3_LABELS)
+                    Me._lastOrderRef = pack.GetShippingLabelFormatAsString(USE_THERMAL_4x3_LABELS)
+                    label = pack.GetShippingLabelFormatAsString(USE_THERMAL_4x3_LABELS)
 
                     Me.LogInfo("PrintLabel", "Generate Packing List on Zebra.")
                     Me._auxiliaryPrinter.SendLabelFormat(MultiItemPackListLabel.BuildPackingLabelPage1(pack))
-                    Me._auxiliaryLabel = pack.GetPackingLabelFormat()
+                    Me._auxiliaryLabel = Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
 
                     ' Always append the Packing List onto the shipping label.
-                    label = label & CRLF & pack.GetPackingLabelFormat()
+                    label = label & CRLF & Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
 
                     ' With more than one line item, the printers, the cached strings and the
                     ' archived label each get different page builds. Change the page numbers as a
                     ' set.
                     If (pack.Order.LineItems.Count > 1) Then
                         Me._primaryPrinter.SendLabelFormat(MultiItemPackListLabel.BuildPackingLabelShippingSidePageX(2))
-                        Me._lastOrderRef = Me._lastOrderRef & MultiItemPackListLabel.BuildPackingLabelPageX(4, pack)
+                        Me._lastOrderRef = Me._lastOrderRef & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(4, pack))
 
-                        label = label & CRLF & MultiItemPackListLabel.BuildPackingLabelPageX(5, pack)
+                        label = label & CRLF & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(5, pack))
 
                         Me._auxiliaryPrinter.SendLabelFormat(MultiItemPackListLabel.BuildPackingLabelPageX(6, pack))
-                        Me._auxiliaryLabel = Me._auxiliaryLabel & MultiItemPackListLabel.BuildPackingLabelPageX(6, pack)
+                        Me._auxiliaryLabel = Me._auxiliaryLabel & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(6, pack))
 
-                        label = label & CRLF & MultiItemPackListLabel.BuildPackingLabelPageX(8, pack)
+                        label = label & CRLF & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(8, pack))
 
                     End If
 
@@ -130,17 +130,17 @@ Partial Public Class ShippingManager
 
                     Me.LogInfo("PrintLabel", "Generate Direct Ship label on Oki.")
                     Me._primaryPrinter.SendLabelFormat(pack.GetShippingLabelFormat(EMULATE_ZEBRA))
-                    label = pack.GetShippingLabelFormat(USE_THERMAL_4x3_LABELS)
+                    label = pack.GetShippingLabelFormatAsString(USE_THERMAL_4x3_LABELS)
                     Me._lastOrderRef = label
                     If (SettingsModule.Settings.UseDualHeadedPrinter) Then
                         Me.LogInfo("PrintLabel", "Generate Packing List on Zebra.")
                         Me._auxiliaryPrinter.SendLabelFormat(pack.GetPackingLabelFormat())
-                        label = label & CRLF & pack.GetPackingLabelFormat()
-                        Me._auxiliaryLabel = pack.GetPackingLabelFormat()
+                        label = label & CRLF & Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
+                        Me._auxiliaryLabel = Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
 
                     ElseIf (Me._auxiliaryPrinter IsNot Nothing) Then
                         Me._auxiliaryPrinter.SendLabelFormat(blankLabel)
-                        Me._auxiliaryLabel = pack.GetPackingLabelFormat()
+                        Me._auxiliaryLabel = Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
                     End If
 
                 End If
@@ -176,10 +176,7 @@ Partial Public Class ShippingManager
 
         ' Copy the delegate first so a handler removed between the check and the call cannot leave
         ' it Nothing.
-        Dim handler As PackageCompleteDelegate = Me._packageComplete
-        If (handler IsNot Nothing) Then
-            handler.Invoke(Me, pack)
-        End If
+        RaiseEvent PackageComplete(Me, pack)
 
     End Sub
 

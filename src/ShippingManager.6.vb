@@ -1,7 +1,7 @@
 #Const INCLUDE_LogMessage = True
 Imports NA.UtilityManager
 Imports NA.CommunicationManager
-Imports NA.CommunicationManager.SAPAIIControl
+Imports Outbound_Verify.SAPAIIControl
 Imports NA.CommunicationManager.RS232Control
 Imports NA.CommunicationManager.SerialPortManager
 Imports OutboundVerification

@@ -141,10 +141,10 @@ Partial Public Class ShippingManager
                 End If
 
                 If (Me.AllPackages.Count = 0) AndAlso (Me.LastMatched Is Nothing) AndAlso (Me.SecondaryPackage Is Nothing) AndAlso (Me.SlotTwoPackage Is Nothing) AndAlso (Me.QuaternaryPackage Is Nothing) AndAlso (Me.SecondaryQueue.Count = 0) Then
-                    Return 1
+                    Return 0
                 End If
 
-                Return 0
+                Return 1
             End Get
         End Property
 

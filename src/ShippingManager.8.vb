@@ -20,6 +20,12 @@ Partial Public Class ShippingManager
         Paused
         Complete
         Stopped
+        ' A new manager is Ready, which is handled as Initializing; a run whose packages are all
+        ' scanned (shipment split) is Complete.
+        Ready = Initializing
+        SHIPMENT_SPLIT = Complete
+        eNormalRunning = Running
+        ManualPause
     End Enum
 
     Public Enum ShipEventTypes
@@ -37,6 +43,38 @@ Partial Public Class ShippingManager
         SAPReply
         PackageExit
         PackageExitComplete
+        ' The names the parts queue and handle; one event under two names is one value.
+        Initialize = InitComplete
+        Start = StartDelivery
+        StartShipping = StartDelivery
+        Pause = PauseDelivery
+        PauseShipping = PauseDelivery
+        [Resume] = ResumeDelivery
+        ResumeShipping = ResumeDelivery
+        StopShipping = StopDelivery
+        SAPReplyRead = SAPReply
+        SapReplyReceived = SAPReply
+        ReceivePrinterReply = LabelPrinted
+        ContinueShipPackage = LabelPrinted
+        SerialScanned
+        MCCom = SerialScanned
+        ScanTimeout
+        WeightEnforcementPass
+        PackageReady
+        ReleasePackage
+        ShutDown
+        EnableAutoScan
+        DisableAutoScan
+        DoorClosed
+        DoorOpened
+        VestStationLightBarrierBlocked
+        VestStationLightBarrierCleared
+        DebugPackage
+        DebugTagRead
+        DebugTagSignal
+        DebugStartLabel
+        DebugSignalLabel
+        FinalizeLabel
     End Enum
 
 

@@ -65,13 +65,13 @@ Partial Public Class ShippingManager
 
 
     ''' <summary>
-    ''' Ready, ManualPause and Complete count as inactive; every other state is active, and Start is
-    ''' refused while active.
+    ''' Ready, ManualPause, Complete and Stopped count as inactive; every other state is active, and
+    ''' Start is refused while active.
     ''' </summary>
     Public ReadOnly Property IsActive() As Boolean
         Get
             Select Case State
-                Case RunStates.ManualPause, RunStates.Complete, RunStates.Ready
+                Case RunStates.ManualPause, RunStates.Complete, RunStates.Ready, RunStates.Stopped
                     Return False
                 Case Else
                     Return True
@@ -189,7 +189,7 @@ Partial Public Class ShippingManager
             SyncLock _stateLock
                 ' Reading State here takes _stateLock again on the same thread; SyncLock is
                 ' reentrant, so this does not deadlock.
-                If State = RunStates.ManualPause AndAlso _pauseReason IsNot Nothing Then
+                If State = RunStates.Paused AndAlso _pauseReason IsNot Nothing Then
                     Return _pauseReason
                 End If
             End SyncLock
@@ -212,8 +212,8 @@ Partial Public Class ShippingManager
 
     Public Sub Initialize(ByVal ReaderCtrl As XR400Control, ByVal TopPrinterCtrl As PrinterControl, ByVal BottomPrinterCtrl As PrinterControl, ByVal DirectShipPrinterCtrl As PrinterControl, ByVal DIOCtrl As DIOControl)
         SyncLock _stateLock
-            ' The signal starts set, so the worker is not blocked until a pause resets it.
-            _resumeSignal = New ManualResetEvent(True)
+            ' The signal is set by Shutdown; until then the worker waits for events.
+            _resumeSignal = New ManualResetEvent(False)
             _eventQueue = New BlockingQueue(Of ShipEvent)(2000)
             _sapReplies = New Queue(Of SAPAIIControl.SAPReplyInfo)()
 
