@@ -15,6 +15,7 @@ Public Module AppStartup
         Application.EnableVisualStyles()
         Application.SetCompatibleTextRenderingDefault(False)
         WriteLogEntry("Outbound Verify started.")
+        Application.Run(New frmMain())
     End Sub
 
     Public Sub WriteLogEntry(ByVal text As String)

@@ -98,3 +98,42 @@ End Class
 Public NotInheritable Class DistributionChannels
     Public Const WALMART As String = "03"
 End Class
+
+''' <summary>
+''' The status codes that SAP AII's reply carries in its process element (SAPReplyInfo.ExtCmd).
+''' </summary>
+Public NotInheritable Class AppControl
+    Public NotInheritable Class SapSC
+        Public Const code_SendOK As String = "OK"
+        Public Const code_SendWarn As String = "WARN"
+        Public Const code_SendError As String = "ERROR"
+        Public Const code_SendFatal As String = "FATAL"
+    End Class
+End Class
+
+''' <summary>
+''' The program's prompts, formatted with their arguments.
+''' </summary>
+Public NotInheritable Class Translation
+    Public Shared Function GetText(ByVal Text As String, ByVal ParamArray Args() As Object) As String
+        Return String.Format(Text, Args)
+    End Function
+End Class
+
+''' <summary>
+''' Status flags of the I/O controller kept as files in the program's folder: a status is Running
+''' while the file <controller>.<status> exists there.
+''' </summary>
+Public Module File_status
+
+    Public Enum State
+        Stopped
+        Running
+    End Enum
+
+    Public Function GetPLCStatus(ByVal PLCName As String, ByVal StatusName As String, ByVal CheckFile As Boolean) As State
+        If CheckFile AndAlso IO.File.Exists(IO.Path.Combine(Application.StartupPath, PLCName & "." & StatusName)) Then Return State.Running
+        Return State.Stopped
+    End Function
+
+End Module

@@ -20,9 +20,9 @@ Partial Public Class ShippingManager
         Paused
         Complete
         Stopped
-        ' A new manager is Ready, which is handled as Initializing; a run whose packages are all
-        ' scanned (shipment split) is Complete.
-        Ready = Initializing
+        ' A new manager is Ready, which is handled as Stopped (a run can be started); a run whose
+        ' packages are all scanned (shipment split) is Complete.
+        Ready = Stopped
         SHIPMENT_SPLIT = Complete
         eNormalRunning = Running
         ManualPause

@@ -7,34 +7,34 @@ Partial Public Class frmMain
         ' A timestamp in year 1 counts as no post recorded, so only the top banner turns red and
         ' the detail fields are left as they were.
         If cPostInfo.TimeStamp.Year <> 1 Then
-            MessageLabel2.Text = "Last Post Move..."
-            MessageLabel2.ForeColor = Color.Black
-            MessageLabel2.BackColor = Color.LimeGreen
+            lblSAPTx.Text = "Last Post Move..."
+            lblSAPTx.ForeColor = Color.Black
+            lblSAPTx.BackColor = Color.LimeGreen
             ' Codes 5 and below still need a post, 6 means completed, and anything above 6 is
             ' shown in red with its number.
             If cPostInfo.StatusCode > 5 Then
                 Select Case cPostInfo.StatusCode
                     Case 6
-                        DetailLabel.Text = "Completed"
-                        DetailLabel.ForeColor = Color.Black
-                        DetailLabel.BackColor = Color.LimeGreen
-                        FirstTextBox.Text = "All Records Posted and Validated with Success."
-                        FirstTextBox.ForeColor = Color.Black
-                        FirstTextBox.BackColor = Color.PaleGreen
+                        lblSAPRx.Text = "Completed"
+                        lblSAPRx.ForeColor = Color.Black
+                        lblSAPRx.BackColor = Color.LimeGreen
+                        txtSAPLastReply.Text = "All Records Posted and Validated with Success."
+                        txtSAPLastReply.ForeColor = Color.Black
+                        txtSAPLastReply.BackColor = Color.PaleGreen
                     Case Else
-                        DetailLabel.Text = "Result:" & cPostInfo.StatusCode.ToString
-                        DetailLabel.ForeColor = Color.White
-                        DetailLabel.BackColor = Color.Red
+                        lblSAPRx.Text = "Result:" & cPostInfo.StatusCode.ToString
+                        lblSAPRx.ForeColor = Color.White
+                        lblSAPRx.BackColor = Color.Red
                 End Select
             Else
-                DetailLabel.Text = "Needs Post!"
-                DetailLabel.ForeColor = Color.White
-                DetailLabel.BackColor = Color.Red
+                lblSAPRx.Text = "Needs Post!"
+                lblSAPRx.ForeColor = Color.White
+                lblSAPRx.BackColor = Color.Red
             End If
         Else
-            MessageLabel2.Text = "Needs Post!"
-            MessageLabel2.ForeColor = Color.White
-            MessageLabel2.BackColor = Color.Red
+            lblSAPTx.Text = "Needs Post!"
+            lblSAPTx.ForeColor = Color.White
+            lblSAPTx.BackColor = Color.Red
         End If
     End Sub
 
@@ -49,29 +49,29 @@ Partial Public Class frmMain
         End If
         ' For example, Id "A1 " with MessageNum 12 gives "A1(12):", then a line break and ExtCmd.
         ' A missing Id shows "#Processing..." in its place.
-        FirstTextBox.Text = Trim(strId) & "(" & CStr(cReplyInfo.MessageNum) & "):" & vbCrLf & cReplyInfo.ExtCmd
+        txtSAPLastReply.Text = Trim(strId) & "(" & CStr(cReplyInfo.MessageNum) & "):" & vbCrLf & cReplyInfo.ExtCmd
         ' Warnings and unknown codes share yellow, and errors and fatals share red, so an unknown
         ' code never looks like a success.
         Select Case cReplyInfo.ExtCmd
             Case AppControl.SapSC.code_SendOK
-                FirstTextBox.ForeColor = Color.Black
-                FirstTextBox.BackColor = Color.LimeGreen
+                txtSAPLastReply.ForeColor = Color.Black
+                txtSAPLastReply.BackColor = Color.LimeGreen
 
             Case AppControl.SapSC.code_SendWarn
-                FirstTextBox.ForeColor = Color.Black
-                FirstTextBox.BackColor = Color.Yellow
+                txtSAPLastReply.ForeColor = Color.Black
+                txtSAPLastReply.BackColor = Color.Yellow
 
             Case AppControl.SapSC.code_SendError
-                FirstTextBox.ForeColor = Color.White
-                FirstTextBox.BackColor = Color.Red
+                txtSAPLastReply.ForeColor = Color.White
+                txtSAPLastReply.BackColor = Color.Red
 
             Case AppControl.SapSC.code_SendFatal
-                FirstTextBox.ForeColor = Color.White
-                FirstTextBox.BackColor = Color.Red
+                txtSAPLastReply.ForeColor = Color.White
+                txtSAPLastReply.BackColor = Color.Red
 
             Case Else
-                FirstTextBox.ForeColor = Color.Black
-                FirstTextBox.BackColor = Color.Yellow
+                txtSAPLastReply.ForeColor = Color.Black
+                txtSAPLastReply.BackColor = Color.Yellow
         End Select
     End Sub
 
@@ -79,22 +79,22 @@ Partial Public Class frmMain
     Private Sub HandlePreviousClick( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs _
-    )
+    ) Handles btnPreviousLabel.Click
         StepBackward()
     End Sub
 
     Private Sub HandleNextClick( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs _
-    )
+    ) Handles btnNextLabel.Click
         NavigatePage()
     End Sub
 
     Private Sub RefreshPreview( _
         ByVal sender As System.Object, _
         ByVal e As System.EventArgs _
-    )
-        LabelViewerPanel.Hide()
+    ) Handles btnCloseLabelViewer.Click
+        pnlLabelViewer.Hide()
     End Sub
 
 

@@ -52,8 +52,8 @@ Partial Public Class frmMain
 
         Dim xControlText As String = EmbeddedStringReader.ReadString(29538)
 
-        PreviousButton.Enabled = (If(_canGoBack, 1, 0) = EmbeddedDataReader.ReadInt32(6816))
-        NextButton.Enabled = (If(_canGoForward, 1, 0) = EmbeddedDataReader.ReadInt32(6820))
+        btnPreviousLabel.Enabled = (If(_canGoBack, 1, 0) = EmbeddedDataReader.ReadInt32(6816))
+        btnNextLabel.Enabled = (If(_canGoForward, 1, 0) = EmbeddedDataReader.ReadInt32(6820))
 
         ' Below this batch index, the button states set just above are replaced by stored values
         ' and the picture is cleared.
@@ -72,25 +72,25 @@ Partial Public Class frmMain
                     ' used. The MemoryStream held in _labelBatches must therefore not be disposed
                     ' while this picture is shown. Data that is not a valid image makes the call
                     ' throw.
-                    LabelPicture.Image = Image.FromStream(imageStream)
+                    picLabel.Image = Image.FromStream(imageStream)
                 Else
-                    LabelPicture.Image = Nothing
+                    picLabel.Image = Nothing
                     xControlText = xControlText & EmbeddedStringReader.ReadString(29635)
                 End If
             Else
                 xControlText = xControlText & EmbeddedStringReader.ReadString(29646)
-                LabelPicture.Image = Nothing
+                picLabel.Image = Nothing
             End If
 
         Else
             xControlText = xControlText & EmbeddedStringReader.ReadString(22025)
-            PreviousButton.Enabled = (EmbeddedDataReader.ReadInt32(6840) <> 0)
-            NextButton.Enabled = (EmbeddedDataReader.ReadInt32(6844) <> 0)
-            LabelPicture.Image = Nothing
+            btnPreviousLabel.Enabled = (EmbeddedDataReader.ReadInt32(6840) <> 0)
+            btnNextLabel.Enabled = (EmbeddedDataReader.ReadInt32(6844) <> 0)
+            picLabel.Image = Nothing
         End If
 
         ' The status text is assigned once, after every branch has added its part.
-        LabelStatusLabel.Text = xControlText
+        lblLabelStatus.Text = xControlText
 
     End Sub
 

@@ -44,9 +44,9 @@ Partial Public Class frmMain
         Dim tmpPackingLabel As New PackingLabel()
         Dim tmpShippingLabel As New ShippingLabel()
 
-        ActionButtonOne.Visible = False
-        ActionButtonTwo.Visible = False
-        ActionButtonThree.Visible = False
+        Button1.Visible = False
+        Button2.Visible = False
+        Button3.Visible = False
 
         InitializeDevices()
         ShowLineNumber()
@@ -61,8 +61,8 @@ Partial Public Class frmMain
         UpdateDioStatus()
 
         ' Polling starts before the database is opened, so ticks may run while it is still closed.
-        PollTimer.Interval = 1000
-        PollTimer.Enabled = True
+        tmrPeriodic.Interval = 1000
+        tmrPeriodic.Enabled = True
 
         EnsureDatabaseOpen()
         UpdateSapStatus()
@@ -107,20 +107,20 @@ Partial Public Class frmMain
         ShutdownDevices()
         MyBase.OnFormClosed(e)
     End Sub
-    Private Sub HandleAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandleAboutClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles picNALogo.Click
         AboutBox.Show()
     End Sub
-    Private Sub HandlePreviousLabelClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandlePreviousLabelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvwOrders.SelectedIndexChanged
         ' With nothing selected, the first line is used.
-        If OrderListView.SelectedIndices.Count > 0 Then
-            SetSelectedIndex(OrderListView.SelectedIndices.Item(0))
+        If lvwOrders.SelectedIndices.Count > 0 Then
+            SetSelectedIndex(lvwOrders.SelectedIndices.Item(0))
         Else
             SetSelectedIndex(0)
         End If
     End Sub
-    Private Sub HandleLabelSelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If OrderListView.SelectedIndices.Count > 0 Then
-            Dim selectedIndex As Integer = OrderListView.SelectedIndices.Item(0)
+    Private Sub HandleLabelSelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvwOrders.DoubleClick
+        If lvwOrders.SelectedIndices.Count > 0 Then
+            Dim selectedIndex As Integer = lvwOrders.SelectedIndices.Item(0)
             If _shippingManager Is Nothing Then
                 Return
             End If
@@ -133,20 +133,20 @@ Partial Public Class frmMain
             If selectedIndex >= 0 And selectedIndex < orderList.Count Then
                 If orderList(selectedIndex).ShippingLabelTemplate Is Nothing Then
                     BuildLabelBatches(orderList(_currentIndex))
-                    LabelViewerPanel.Show()
+                    pnlLabelViewer.Show()
                 Else
-                    LabelViewerPanel.Hide()
+                    pnlLabelViewer.Hide()
                 End If
             End If
         End If
     End Sub
-    Private Sub HandlePlaceholderEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandlePlaceholderEvent(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click, Button2.Click, Button3.Click
     End Sub
     ''' <summary>
     ''' One button both starts and stops. Initializing does nothing, and a stop from Running or
     ''' Paused goes through ConfirmStop.
     ''' </summary>
-    Private Sub HandleRunStateChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandleRunStateChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStartStop.Click
         Select Case _shippingManager.State
             Case ShippingManager.RunStates.Initializing
             Case ShippingManager.RunStates.Complete, ShippingManager.RunStates.Stopped
@@ -155,7 +155,7 @@ Partial Public Class frmMain
                 ConfirmStop()
         End Select
     End Sub
-    Private Sub HandlePauseResumeClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandlePauseResumeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPauseResume.Click
         ' Pause and resume only act while a run is under way; every other state ignores the click.
         Select Case _shippingManager.State
             Case ShippingManager.RunStates.Initializing
@@ -166,7 +166,7 @@ Partial Public Class frmMain
                 _shippingManager.Resume()
         End Select
     End Sub
-    Private Sub HandleSkipLineClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandleSkipLineClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSkipLineItem.Click
         ' Skipping is only possible when lines must load in a fixed order, and only while paused.
         ' The user is then asked, with No as the default.
         If Not _shippingManager.AllowLoadInAnyOrder Then
@@ -185,7 +185,7 @@ Partial Public Class frmMain
             End Select
         End If
     End Sub
-    Private Sub HandlePrintLastLabelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ActionButton.Click
+    Private Sub HandlePrintLastLabelClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrintLastLabel.Click
         If _shippingManager.CanPrintLastLabel Then
             _shippingManager.PrintLastLabel()
 
@@ -194,7 +194,7 @@ Partial Public Class frmMain
             Dim tmpResult = BigMessageBox.Show("There has been no qualifying label before this one. Continue printing label?", "Printing Last Label", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly)
         End If
     End Sub
-    Private Sub HandleOptionsClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandleOptionsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOptions.Click
         Dim tmpfrmOptions = New frmOptions(_readerControl, _primaryPrinter, _secondaryPrinter, _digitalIo, _shippingManager.IsActive)
         ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here even
         ' if ShowDialog throws.
@@ -215,16 +215,16 @@ Partial Public Class frmMain
             End If
         End Try
     End Sub
-    Private Sub HandleRefreshRequest(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleRefreshRequest(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsslDatabaseStatus.Click
         EnsureDatabaseOpen()
     End Sub
-    Private Sub HandlePollTimerTick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandlePollTimerTick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrPeriodic.Tick
         ' Ticks are stopped while the work runs so a slow OnTimerTick cannot overlap the next
         ' tick. Re-enabling restarts the 1000 ms count, so the next poll comes a full second after
         ' this one ends. If OnTimerTick throws, the timer stays disabled.
-        PollTimer.Enabled = False
+        tmrPeriodic.Enabled = False
         OnTimerTick()
-        PollTimer.Enabled = True
+        tmrPeriodic.Enabled = True
     End Sub
 
 End Class

@@ -263,7 +263,7 @@ Partial Public Class frmMain
         fp.Hide()
 
         Dim retval As Boolean = _shippingManager.Start(allOrders, allowMulti)
-        LabelViewerPanel.Hide()
+        pnlLabelViewer.Hide()
 
         LoadOrders()
 

@@ -55,7 +55,7 @@ Partial Public Class frmMain
         Dim jalvaviaS2STmp As ShippingLabel = ResolveJalvaviaS2SLabel()
         ' Assigned even when Nothing, so a missing S2S template is reported but does not stop the
         ' build.
-        OrderDetailObj.JalvaviaS2SLabelTemplate = jalvaviaS2STmp
+        OrderDetailObj.WalmartS2SLabelTemplate = jalvaviaS2STmp
 
 
         '''''''''''''''''''''

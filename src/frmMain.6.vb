@@ -137,7 +137,7 @@ Partial Public Class frmMain
                     'Do Nothing for now.
 
                 Case ShippingManager.RunStates.Paused
-                    ActionButton.Visible = True
+                    btnPrintLastLabel.Visible = True
 
                     ' The warning box is only shown when the manager supplies a pause message.
                     If _shippingManager.PauseMessage IsNot Nothing Then

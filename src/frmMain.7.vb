@@ -31,8 +31,8 @@ Partial Public Class frmMain
             Else
                 ' Bit 8 of the second input word drives this label; &H0100 gives ImageIndex 1, and
                 ' &H0000 gives 0.
-                SeventhLabel.ImageIndex = (inputs9to16 >> 8) And &H1
-                EighthLabel.ImageIndex = (inputs9to16 >> 12) And &H1
+                lblProductEntry.ImageIndex = (inputs9to16 >> 8) And &H1
+                lblProductExit.ImageIndex = (inputs9to16 >> 12) And &H1
             End If
         Catch ex As Exception
             WriteLogEntry("Error processing input changed event: " & ex.Message, New Object() {})
@@ -47,7 +47,7 @@ Partial Public Class frmMain
             Else
                 ' Bits 1 and 2 of the second output byte are ORed with 2, so the index is always 2
                 ' or 3. For example, &H02 gives 2 Or 1 = 3, and &H04 gives 2 Or 2 = 2.
-                EleventhLabel.ImageIndex = 2 Or ((outputs9to16 >> 1) And &H3)
+                lblConveyorEnabled.ImageIndex = 2 Or ((outputs9to16 >> 1) And &H3)
             End If
         Catch ex As Exception
             WriteLogEntry("Error processing output changed event: " & ex.Message, New Object() {})
@@ -115,7 +115,7 @@ Partial Public Class frmMain
 
     Private Sub ShowLineNumber()
 
-        SecondLabel.Text = Settings.LineNum.ToString()
+        lblConveyorNumValue.Text = Settings.LineNum.ToString()
     End Sub
 
     Private Sub LoadOrders()
@@ -139,12 +139,12 @@ Partial Public Class frmMain
         End If
 
         If Not _shippingManager.AllowLoadInAnyOrder Then
-            MessageLabel.Text = "NO"
+            lblLoadOrderStatus.Text = "NO"
         Else
-            MessageLabel.Text = "YES"
+            lblLoadOrderStatus.Text = "YES"
         End If
 
-        OrderListView.Items.Clear()
+        lvwOrders.Items.Clear()
 
         expQty = 0
         currentQty = 0
@@ -156,15 +156,15 @@ Partial Public Class frmMain
                 li.ForeColor = Color.LightGray
             End If
 
-            OrderListView.Items.Add(li)
+            lvwOrders.Items.Add(li)
 
             ' The totals include completed orders, which are only greyed out, not skipped.
             expQty = expQty + o.ExpQty
             currentQty = currentQty + o.CurrentQty
         Next
 
-        CurrentLabel.Text = expQty.ToString(vbNullString)
-        ProcessedLabel.Text = currentQty.ToString(vbNullString)
+        lblTotalOrderExpQty.Text = expQty.ToString(vbNullString)
+        lblTotalOrderCurrentQty.Text = currentQty.ToString(vbNullString)
 
         ' Runs after the list is filled so every order starts unchecked.
         UnCheckAllOrders()
@@ -197,13 +197,13 @@ Partial Public Class frmMain
         ' An index outside the list, such as -1, clears the line items and their totals.
         If _currentIndex >= 0 And _currentIndex < orderList.Count Then
             data = _shippingManager.OrderList(_currentIndex)
-            ErrorLabel.Text = data.DocNum
+            lblLineItemsDocNumValue.Text = data.DocNum
 
             ' Repaints now so the order number shows while the line items are loaded.
             Me.Refresh() 'Update all text before iterations
             expQty = 0
             currentQty = 0
-            LineItemListView.Items.Clear()
+            lvwLineItems.Items.Clear()
             For Each lit As DataTypes.LineItemDetail In data.LineItems
                 items = New String() {lit.ProductId, lit.Description, lit.ExpQty.ToString(), lit.CurrentQty.ToString()}
                 Dim li As New ListViewItem(items)
@@ -211,22 +211,34 @@ Partial Public Class frmMain
                     li.ForeColor = Color.LightGray
                 End If
 
-                LineItemListView.Items.Add(li)
+                lvwLineItems.Items.Add(li)
 
                 expQty = expQty + lit.ExpQty
                 currentQty = currentQty + lit.CurrentQty
             Next
 
-            FifteenthLabel.Text = expQty.ToString(vbNullString)
-            FourteenthLabel.Text = currentQty.ToString(vbNullString)
+            lblTotalLineItemExpQty.Text = expQty.ToString(vbNullString)
+            lblTotalLineItemCurrentQty.Text = currentQty.ToString(vbNullString)
             ' Runs after the items are added so the check marks are redrawn.
             UnCheckAllItems() 'redraw so all checked items show up as checked
         Else
-            LineItemListView.Items.Clear()
+            lvwLineItems.Items.Clear()
             ' Nothing leaves both total labels blank.
-            FifteenthLabel.Text = Nothing
-            FourteenthLabel.Text = Nothing
+            lblTotalLineItemExpQty.Text = Nothing
+            lblTotalLineItemCurrentQty.Text = Nothing
         End If
+    End Sub
+
+    Private Sub UnCheckAllOrders()
+        For Each item As ListViewItem In lvwOrders.Items
+            item.Checked = False
+        Next
+    End Sub
+
+    Private Sub UnCheckAllItems()
+        For Each item As ListViewItem In lvwLineItems.Items
+            item.Checked = False
+        Next
     End Sub
 
 End Class

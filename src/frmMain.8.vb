@@ -20,15 +20,15 @@ Partial Class frmMain
         ' The message tells the operator whether orders must be loaded in sequence or in any
         ' order.
         If Not _shippingManager.AllowLoadInAnyOrder Then
-            MessageLabel.Text = Holders.EmbeddedStringReader.ReadString(28464)
+            lblLoadOrderStatus.Text = Holders.EmbeddedStringReader.ReadString(28464)
         Else
-            MessageLabel.Text = Holders.EmbeddedStringReader.ReadString(28529)
+            lblLoadOrderStatus.Text = Holders.EmbeddedStringReader.ReadString(28529)
         End If
         Dim totalQty As Integer = Holders.EmbeddedDataReader.ReadInt32(6288)
-        ' OrderListView rows are reached by the same index as OrderList. Rows must be loaded one
+        ' lvwOrders rows are reached by the same index as OrderList. Rows must be loaded one
         ' per order in list order, or Items(i) throws or updates the wrong row.
         For i As Integer = Holders.EmbeddedDataReader.ReadInt32(6292) To orders.Count - Holders.EmbeddedDataReader.ReadInt32(6296) Step Holders.EmbeddedDataReader.ReadInt32(6304)
-            Dim item As ListViewItem = OrderListView.Items(i)
+            Dim item As ListViewItem = lvwOrders.Items(i)
             item.SubItems(Holders.EmbeddedDataReader.ReadInt32(6300)).Text = orders(i).CurrentQty.ToString()
             If orders(i).IsComplete Then
                 Holders.InstanceHolder027.c6f78ea2e9481a70c65f0900b86da1614(item, Holders.InstanceHolder0952.ce94284ffc3852a7e883c6b4408225146())
@@ -37,7 +37,7 @@ Partial Class frmMain
             ' running count, so it always matches the list.
             totalQty += orders(i).CurrentQty
         Next
-        ProcessedLabel.Text = totalQty.ToString()
+        lblTotalOrderCurrentQty.Text = totalQty.ToString()
         Holders.InstanceHolder0833.c6f78ea2e9481a70c65f0900b86da1614(Me)
     End Sub
 
@@ -61,20 +61,20 @@ Partial Class frmMain
             Dim order As DataTypes.OrderDetail = _shippingManager.OrderList(_currentIndex)
             Holders.InstanceHolder0142.c6f78ea2e9481a70c65f0900b86da1614(Me)
             Dim totalQty As Integer = Holders.EmbeddedDataReader.ReadInt32(6316)
-            ' LineItemListView rows are reached by the same index as order.LineItems. The view
+            ' lvwLineItems rows are reached by the same index as order.LineItems. The view
             ' must already hold one row per line item in that order, or Items(i) throws.
             For i As Integer = Holders.EmbeddedDataReader.ReadInt32(6320) To order.LineItems.Count - Holders.EmbeddedDataReader.ReadInt32(6324) Step Holders.EmbeddedDataReader.ReadInt32(6332)
-                Dim item As ListViewItem = LineItemListView.Items(i)
+                Dim item As ListViewItem = lvwLineItems.Items(i)
                 item.SubItems(Holders.EmbeddedDataReader.ReadInt32(6328)).Text = order.LineItems(i).CurrentQty.ToString()
                 If order.LineItems(i).IsComplete Then
                     Holders.InstanceHolder027.c6f78ea2e9481a70c65f0900b86da1614(item, Holders.InstanceHolder0952.ce94284ffc3852a7e883c6b4408225146())
                 End If
                 totalQty += order.LineItems(i).CurrentQty
             Next
-            FourteenthLabel.Text = totalQty.ToString(Holders.EmbeddedStringReader.ReadString(28600))
+            lblTotalLineItemCurrentQty.Text = totalQty.ToString(Holders.EmbeddedStringReader.ReadString(28600))
             Holders.InstanceHolder0833.c6f78ea2e9481a70c65f0900b86da1614(Me)
         Else
-            LineItemListView.Items.Clear()
+            lvwLineItems.Items.Clear()
         End If
     End Sub
 
@@ -86,8 +86,8 @@ Partial Class frmMain
         Static _initialized As Boolean = Holders.EmbeddedDataReader.ReadInt32(6344) <> 0
         If _initialized Then
             _initialized = Holders.EmbeddedDataReader.ReadInt32(6356) <> 0
-            PackageGrid.Columns.Clear()
-            PackageGrid.Columns.AddRange(PackageLocationView.GetDataGridViewColumns())
+            dgvInProgressStatus.Columns.Clear()
+            dgvInProgressStatus.Columns.AddRange(PackageLocationView.GetDataGridViewColumns())
         End If
         Dim locations As List(Of PackageLocationView)
         ' Unlike the refresh methods there is no null check here, so _shippingManager must be set
@@ -99,7 +99,7 @@ Partial Class frmMain
         Next
         ' A new list is bound on every call, so the grid shows a fresh copy of the in-process
         ' status and nothing edits the old one.
-        PackageGrid.DataSource = locations
+        dgvInProgressStatus.DataSource = locations
     End Sub
 
     ''' <summary>
@@ -107,14 +107,14 @@ Partial Class frmMain
     ''' </summary>
     Private Sub ResetDisplay()
         _currentIndex = Holders.EmbeddedDataReader.ReadInt32(6360)
-        MessageLabel.Text = Nothing
-        ErrorLabel.Text = Nothing
-        OrderListView.Items.Clear()
-        CurrentLabel.Text = Nothing
-        ProcessedLabel.Text = Nothing
-        LineItemListView.Items.Clear()
-        CurrentLabel.Text = Nothing
-        FifteenthLabel.Text = Nothing
+        lblLoadOrderStatus.Text = Nothing
+        lblLineItemsDocNumValue.Text = Nothing
+        lvwOrders.Items.Clear()
+        lblTotalOrderExpQty.Text = Nothing
+        lblTotalOrderCurrentQty.Text = Nothing
+        lvwLineItems.Items.Clear()
+        lblTotalOrderExpQty.Text = Nothing
+        lblTotalLineItemExpQty.Text = Nothing
         Holders.InstanceHolder133.c6f78ea2e9481a70c65f0900b86da1614(Me)
     End Sub
 
@@ -136,55 +136,55 @@ Partial Class frmMain
     Private Sub UpdateStateDisplay()
         Select Case _shippingManager.State
             Case ShippingManager.RunStates.Initializing
-                FirstLabel.Text = Holders.EmbeddedStringReader.ReadString(28611)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.InstanceHolder0723.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28611)
+                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
+                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder0723.ce94284ffc3852a7e883c6b4408225146())
             Case ShippingManager.RunStates.Stopped
-                FirstLabel.Text = Holders.EmbeddedStringReader.ReadString(28626)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.InstanceHolder082.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.ClaimAnchor.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28626)
+                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder082.ce94284ffc3852a7e883c6b4408225146())
+                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.ClaimAnchor.ce94284ffc3852a7e883c6b4408225146())
             Case ShippingManager.RunStates.Running
-                FirstLabel.Text = Holders.EmbeddedStringReader.ReadString(28641)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.InstanceHolder0733.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28641)
+                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
+                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder0733.ce94284ffc3852a7e883c6b4408225146())
             Case ShippingManager.RunStates.Paused
-                FirstLabel.Text = Holders.EmbeddedStringReader.ReadString(28656)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.Sentinel054.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28656)
+                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
+                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel054.ce94284ffc3852a7e883c6b4408225146())
             Case ShippingManager.RunStates.Complete
-                FirstLabel.Text = Holders.EmbeddedStringReader.ReadString(28669)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.InstanceHolder082.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(FirstLabel, Holders.DefaultHolder121.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28669)
+                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder082.ce94284ffc3852a7e883c6b4408225146())
+                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.DefaultHolder121.ce94284ffc3852a7e883c6b4408225146())
         End Select
         Select Case _shippingManager.State
             Case ShippingManager.RunStates.Initializing
-                ConfigureButton(FirstButton, Holders.EmbeddedDataReader.ReadInt32(6364) <> 0, Holders.EmbeddedDataReader.ReadInt32(6368) <> 0, Holders.Images.StartGreen, Holders.EmbeddedStringReader.ReadString(19606))
-                ConfigureButton(FourthButton, Holders.EmbeddedDataReader.ReadInt32(6372) <> 0, Holders.EmbeddedDataReader.ReadInt32(6376) <> 0, Holders.Images.PauseBlue, Holders.EmbeddedStringReader.ReadString(22683))
-                ConfigureButton(FifthButton, Holders.EmbeddedDataReader.ReadInt32(6380) <> 0, Holders.EmbeddedDataReader.ReadInt32(6384) <> 0, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
-                ConfigureButton(ActionButton, Holders.EmbeddedDataReader.ReadInt32(6388) <> 0, Holders.EmbeddedDataReader.ReadInt32(6392) <> 0, Holders.Images.printer, "")
+                ConfigureButton(btnStartStop, Holders.EmbeddedDataReader.ReadInt32(6364) <> 0, Holders.EmbeddedDataReader.ReadInt32(6368) <> 0, Holders.Images.StartGreen, Holders.EmbeddedStringReader.ReadString(19606))
+                ConfigureButton(btnPauseResume, Holders.EmbeddedDataReader.ReadInt32(6372) <> 0, Holders.EmbeddedDataReader.ReadInt32(6376) <> 0, Holders.Images.PauseBlue, Holders.EmbeddedStringReader.ReadString(22683))
+                ConfigureButton(btnSkipLineItem, Holders.EmbeddedDataReader.ReadInt32(6380) <> 0, Holders.EmbeddedDataReader.ReadInt32(6384) <> 0, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
+                ConfigureButton(btnPrintLastLabel, Holders.EmbeddedDataReader.ReadInt32(6388) <> 0, Holders.EmbeddedDataReader.ReadInt32(6392) <> 0, Holders.Images.printer, "")
             ' Complete and Stopped share one button layout. Reprint is enabled only when the
             ' manager reports a last label to print.
             Case ShippingManager.RunStates.Complete, ShippingManager.RunStates.Stopped
-                ConfigureButton(FirstButton, Holders.EmbeddedDataReader.ReadInt32(6396) <> 0, Holders.EmbeddedDataReader.ReadInt32(6400) <> 0, Holders.Images.StartGreen, Holders.EmbeddedStringReader.ReadString(19606))
-                ConfigureButton(FourthButton, Holders.EmbeddedDataReader.ReadInt32(6404) <> 0, Holders.EmbeddedDataReader.ReadInt32(6408) <> 0, Holders.Images.PauseBlue, Holders.EmbeddedStringReader.ReadString(22683))
-                ConfigureButton(FifthButton, Holders.EmbeddedDataReader.ReadInt32(6412) <> 0, Holders.EmbeddedDataReader.ReadInt32(6416) <> 0, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
-                ConfigureButton(ActionButton, Holders.EmbeddedDataReader.ReadInt32(6420) <> 0, _shippingManager.CanPrintLastLabel, Holders.Images.printer, "")
+                ConfigureButton(btnStartStop, Holders.EmbeddedDataReader.ReadInt32(6396) <> 0, Holders.EmbeddedDataReader.ReadInt32(6400) <> 0, Holders.Images.StartGreen, Holders.EmbeddedStringReader.ReadString(19606))
+                ConfigureButton(btnPauseResume, Holders.EmbeddedDataReader.ReadInt32(6404) <> 0, Holders.EmbeddedDataReader.ReadInt32(6408) <> 0, Holders.Images.PauseBlue, Holders.EmbeddedStringReader.ReadString(22683))
+                ConfigureButton(btnSkipLineItem, Holders.EmbeddedDataReader.ReadInt32(6412) <> 0, Holders.EmbeddedDataReader.ReadInt32(6416) <> 0, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
+                ConfigureButton(btnPrintLastLabel, Holders.EmbeddedDataReader.ReadInt32(6420) <> 0, _shippingManager.CanPrintLastLabel, Holders.Images.printer, "")
             Case ShippingManager.RunStates.Running
                 ' While running, the first button shows the stop image and caption, so the same
                 ' button serves as start and stop.
-                ConfigureButton(FirstButton, Holders.EmbeddedDataReader.ReadInt32(6424) <> 0, Holders.EmbeddedDataReader.ReadInt32(6428) <> 0, Holders.Images.StopRed, Holders.EmbeddedStringReader.ReadString(28709))
-                ConfigureButton(FourthButton, Holders.EmbeddedDataReader.ReadInt32(6432) <> 0, Holders.EmbeddedDataReader.ReadInt32(6436) <> 0, Holders.Images.PauseBlue, Holders.EmbeddedStringReader.ReadString(22683))
-                ConfigureButton(FifthButton, Holders.EmbeddedDataReader.ReadInt32(6440) <> 0, Holders.EmbeddedDataReader.ReadInt32(6444) <> 0, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
-                ConfigureButton(ActionButton, Holders.EmbeddedDataReader.ReadInt32(6448) <> 0, Holders.EmbeddedDataReader.ReadInt32(6452) <> 0, Holders.Images.printer, "")
+                ConfigureButton(btnStartStop, Holders.EmbeddedDataReader.ReadInt32(6424) <> 0, Holders.EmbeddedDataReader.ReadInt32(6428) <> 0, Holders.Images.StopRed, Holders.EmbeddedStringReader.ReadString(28709))
+                ConfigureButton(btnPauseResume, Holders.EmbeddedDataReader.ReadInt32(6432) <> 0, Holders.EmbeddedDataReader.ReadInt32(6436) <> 0, Holders.Images.PauseBlue, Holders.EmbeddedStringReader.ReadString(22683))
+                ConfigureButton(btnSkipLineItem, Holders.EmbeddedDataReader.ReadInt32(6440) <> 0, Holders.EmbeddedDataReader.ReadInt32(6444) <> 0, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
+                ConfigureButton(btnPrintLastLabel, Holders.EmbeddedDataReader.ReadInt32(6448) <> 0, Holders.EmbeddedDataReader.ReadInt32(6452) <> 0, Holders.Images.printer, "")
             Case ShippingManager.RunStates.Paused
-                ConfigureButton(FirstButton, Holders.EmbeddedDataReader.ReadInt32(6456) <> 0, Holders.EmbeddedDataReader.ReadInt32(6460) <> 0, Holders.Images.StopRed, Holders.EmbeddedStringReader.ReadString(28709))
+                ConfigureButton(btnStartStop, Holders.EmbeddedDataReader.ReadInt32(6456) <> 0, Holders.EmbeddedDataReader.ReadInt32(6460) <> 0, Holders.Images.StopRed, Holders.EmbeddedStringReader.ReadString(28709))
                 ' When paused, the fourth button switches to the start image and its own caption,
                 ' so pause and resume share one button.
-                ConfigureButton(FourthButton, Holders.EmbeddedDataReader.ReadInt32(6464) <> 0, Holders.EmbeddedDataReader.ReadInt32(6468) <> 0, Holders.Images.StartGreen, Holders.EmbeddedStringReader.ReadString(28720))
+                ConfigureButton(btnPauseResume, Holders.EmbeddedDataReader.ReadInt32(6464) <> 0, Holders.EmbeddedDataReader.ReadInt32(6468) <> 0, Holders.Images.StartGreen, Holders.EmbeddedStringReader.ReadString(28720))
                 ' Skip is enabled while paused only when the manager allows the current line item
                 ' to be skipped.
-                ConfigureButton(FifthButton, Holders.EmbeddedDataReader.ReadInt32(6472) <> 0, _shippingManager.CanSkipLineItem, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
-                ConfigureButton(ActionButton, Holders.EmbeddedDataReader.ReadInt32(6476) <> 0, _shippingManager.CanPrintLastLabel, Holders.Images.printer, "")
+                ConfigureButton(btnSkipLineItem, Holders.EmbeddedDataReader.ReadInt32(6472) <> 0, _shippingManager.CanSkipLineItem, Holders.Images.SkipBlue, Holders.EmbeddedStringReader.ReadString(28686))
+                ConfigureButton(btnPrintLastLabel, Holders.EmbeddedDataReader.ReadInt32(6476) <> 0, _shippingManager.CanPrintLastLabel, Holders.Images.printer, "")
         End Select
     End Sub
 

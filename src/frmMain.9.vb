@@ -22,21 +22,21 @@ Partial Public Class frmMain
 
         Select Case Me._readerControl.CurrentTask
             Case XR400Control.ReaderTask.TagRead
-                Me.FirstStatusLabel.Text = EmbeddedStringReader.ReadString(28735)
-                Me.FirstStatusLabel.ForeColor = Color.Black
-                Me.FirstStatusLabel.Image = My.Resources.That
+                Me.tsslRFIDStatus.Text = EmbeddedStringReader.ReadString(28735)
+                Me.tsslRFIDStatus.ForeColor = Color.Black
+                Me.tsslRFIDStatus.Image = My.Resources.That
             Case XR400Control.ReaderTask.TagWrite
-                Me.FirstStatusLabel.Text = EmbeddedStringReader.ReadString(28754)
-                Me.FirstStatusLabel.ForeColor = Color.Black
-                Me.FirstStatusLabel.Image = My.Resources.That
+                Me.tsslRFIDStatus.Text = EmbeddedStringReader.ReadString(28754)
+                Me.tsslRFIDStatus.ForeColor = Color.Black
+                Me.tsslRFIDStatus.Image = My.Resources.That
             Case XR400Control.ReaderTask.SystemFunctions
-                Me.FirstStatusLabel.Text = EmbeddedStringReader.ReadString(28779)
-                Me.FirstStatusLabel.ForeColor = Color.Black
-                Me.FirstStatusLabel.Image = My.Resources.Settings
+                Me.tsslRFIDStatus.Text = EmbeddedStringReader.ReadString(28779)
+                Me.tsslRFIDStatus.ForeColor = Color.Black
+                Me.tsslRFIDStatus.Image = My.Resources.Settings
             Case XR400Control.ReaderTask.Shutdown
-                Me.FirstStatusLabel.Text = EmbeddedStringReader.ReadString(28798)
-                Me.FirstStatusLabel.ForeColor = Color.Red
-                Me.FirstStatusLabel.Image = My.Resources.XButton
+                Me.tsslRFIDStatus.Text = EmbeddedStringReader.ReadString(28798)
+                Me.tsslRFIDStatus.ForeColor = Color.Red
+                Me.tsslRFIDStatus.Image = My.Resources.XButton
         End Select
 
     End Sub
@@ -71,53 +71,53 @@ Partial Public Class frmMain
             'We are using a directship printer for everthing
             If (Me._directShipPrinter.IsConnected) Then
                 'We have connected to the directship printer
-                Me.PrinterStatusLabel.Text = EmbeddedStringReader.ReadString(20112)
-                Me.PrinterStatusLabel.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28823), Me._directShipPrinter.PortName)
-                Me.PrinterStatusLabel.ForeColor = Color.Black
-                Me.PrinterStatusLabel.Image = My.Resources.That
+                Me.tsslPrinterStatus.Text = EmbeddedStringReader.ReadString(20112)
+                Me.tsslPrinterStatus.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28823), Me._directShipPrinter.PortName)
+                Me.tsslPrinterStatus.ForeColor = Color.Black
+                Me.tsslPrinterStatus.Image = My.Resources.That
             ElseIf (Me._directShipPrinter.IsPortOpen) Then
                 'We have opened the port, but not connected
-                Me.PrinterStatusLabel.Text = EmbeddedStringReader.ReadString(20112)
-                Me.PrinterStatusLabel.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28860))
-                Me.PrinterStatusLabel.ForeColor = Color.Red
-                Me.PrinterStatusLabel.Image = My.Resources.XButton
+                Me.tsslPrinterStatus.Text = EmbeddedStringReader.ReadString(20112)
+                Me.tsslPrinterStatus.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28860))
+                Me.tsslPrinterStatus.ForeColor = Color.Red
+                Me.tsslPrinterStatus.Image = My.Resources.XButton
             Else
                 'We have not opened the port
-                Me.PrinterStatusLabel.Text = EmbeddedStringReader.ReadString(20112)
-                Me.PrinterStatusLabel.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28899), Me._directShipPrinter.PortName)
-                Me.PrinterStatusLabel.ForeColor = Color.Red
-                Me.PrinterStatusLabel.Image = My.Resources.XButton
+                Me.tsslPrinterStatus.Text = EmbeddedStringReader.ReadString(20112)
+                Me.tsslPrinterStatus.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28899), Me._directShipPrinter.PortName)
+                Me.tsslPrinterStatus.ForeColor = Color.Red
+                Me.tsslPrinterStatus.Image = My.Resources.XButton
             End If
         Else
             'We are going to check against our regular printer, and not showing the directship
             If (Me._primaryPrinter.IsConnected) Then
                 'We have connected to the non-cold printer
-                Me.PrinterStatusLabel.Text = EmbeddedStringReader.ReadString(20112)
-                Me.PrinterStatusLabel.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28823), Me._primaryPrinter.PortName)
-                Me.PrinterStatusLabel.ForeColor = Color.Black
-                Me.PrinterStatusLabel.Image = My.Resources.That
+                Me.tsslPrinterStatus.Text = EmbeddedStringReader.ReadString(20112)
+                Me.tsslPrinterStatus.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28823), Me._primaryPrinter.PortName)
+                Me.tsslPrinterStatus.ForeColor = Color.Black
+                Me.tsslPrinterStatus.Image = My.Resources.That
             ElseIf (Me._primaryPrinter.IsPortOpen) Then
                 'We have opened the non-cold printer port, but not connected
-                Me.PrinterStatusLabel.Text = EmbeddedStringReader.ReadString(20112)
-                Me.PrinterStatusLabel.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28860))
-                Me.PrinterStatusLabel.ForeColor = Color.Red
-                Me.PrinterStatusLabel.Image = My.Resources.XButton
+                Me.tsslPrinterStatus.Text = EmbeddedStringReader.ReadString(20112)
+                Me.tsslPrinterStatus.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28860))
+                Me.tsslPrinterStatus.ForeColor = Color.Red
+                Me.tsslPrinterStatus.Image = My.Resources.XButton
             Else
                 'We are not even connected to the non-cold printer
-                Me.PrinterStatusLabel.Text = EmbeddedStringReader.ReadString(20112)
-                Me.PrinterStatusLabel.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28899), Me._primaryPrinter.PortName)
-                Me.PrinterStatusLabel.ForeColor = Color.Red
-                Me.PrinterStatusLabel.Image = My.Resources.XButton
+                Me.tsslPrinterStatus.Text = EmbeddedStringReader.ReadString(20112)
+                Me.tsslPrinterStatus.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28899), Me._primaryPrinter.PortName)
+                Me.tsslPrinterStatus.ForeColor = Color.Red
+                Me.tsslPrinterStatus.Image = My.Resources.XButton
             End If
             ' This check runs after the primary printer branch and overwrites its result, so a
             ' disconnected secondary printer shows red even when the primary is connected.
             If (SettingsModule.Settings.UseDualHeadedPrinter) Then
                 If (Not Me._secondaryPrinter.IsConnected) Then
                     'We are not connected to the cold printer
-                    Me.PrinterStatusLabel.Text = EmbeddedStringReader.ReadString(20112)
-                    Me.PrinterStatusLabel.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28954))
-                    Me.PrinterStatusLabel.ForeColor = Color.Red
-                    Me.PrinterStatusLabel.Image = My.Resources.XButton
+                    Me.tsslPrinterStatus.Text = EmbeddedStringReader.ReadString(20112)
+                    Me.tsslPrinterStatus.ToolTipText = String.Format(EmbeddedStringReader.ReadString(28954))
+                    Me.tsslPrinterStatus.ForeColor = Color.Red
+                    Me.tsslPrinterStatus.Image = My.Resources.XButton
                 End If
             End If
 
@@ -130,15 +130,15 @@ Partial Public Class frmMain
         ' The label text is the same in both branches; only the tooltip, color and image show
         ' whether the digital I/O is connected.
         If (Me._digitalIo.IsConnected) Then
-            Me.DioStatusLabel.Text = EmbeddedStringReader.ReadString(20166)
-            Me.DioStatusLabel.ToolTipText = EmbeddedStringReader.ReadString(29003)
-            Me.DioStatusLabel.ForeColor = Color.Black
-            Me.DioStatusLabel.Image = My.Resources.That
+            Me.tsslDigitalIOStatus.Text = EmbeddedStringReader.ReadString(20166)
+            Me.tsslDigitalIOStatus.ToolTipText = EmbeddedStringReader.ReadString(29003)
+            Me.tsslDigitalIOStatus.ForeColor = Color.Black
+            Me.tsslDigitalIOStatus.Image = My.Resources.That
         Else
-            Me.DioStatusLabel.Text = EmbeddedStringReader.ReadString(20166)
-            Me.DioStatusLabel.ToolTipText = EmbeddedStringReader.ReadString(29052)
-            Me.DioStatusLabel.ForeColor = Color.Red
-            Me.DioStatusLabel.Image = My.Resources.XButton
+            Me.tsslDigitalIOStatus.Text = EmbeddedStringReader.ReadString(20166)
+            Me.tsslDigitalIOStatus.ToolTipText = EmbeddedStringReader.ReadString(29052)
+            Me.tsslDigitalIOStatus.ForeColor = Color.Red
+            Me.tsslDigitalIOStatus.Image = My.Resources.XButton
         End If
 
     End Sub
@@ -149,16 +149,16 @@ Partial Public Class frmMain
         ' whether queries succeed.
         If (Me._database.IsOpen) Then
             'We have connected to the database
-            Me.DatabaseStatusLabel.Text = EmbeddedStringReader.ReadString(20226)
-            Me.DatabaseStatusLabel.ToolTipText = EmbeddedStringReader.ReadString(29109)
-            Me.DatabaseStatusLabel.ForeColor = Color.Black
-            Me.DatabaseStatusLabel.Image = My.Resources.That
+            Me.tsslDatabaseStatus.Text = EmbeddedStringReader.ReadString(20226)
+            Me.tsslDatabaseStatus.ToolTipText = EmbeddedStringReader.ReadString(29109)
+            Me.tsslDatabaseStatus.ForeColor = Color.Black
+            Me.tsslDatabaseStatus.Image = My.Resources.That
         Else
             'We are not connected to the database
-            Me.DatabaseStatusLabel.Text = EmbeddedStringReader.ReadString(20226)
-            Me.DatabaseStatusLabel.ToolTipText = EmbeddedStringReader.ReadString(29152)
-            Me.DatabaseStatusLabel.ForeColor = Color.Red
-            Me.DatabaseStatusLabel.Image = My.Resources.XButton
+            Me.tsslDatabaseStatus.Text = EmbeddedStringReader.ReadString(20226)
+            Me.tsslDatabaseStatus.ToolTipText = EmbeddedStringReader.ReadString(29152)
+            Me.tsslDatabaseStatus.ForeColor = Color.Red
+            Me.tsslDatabaseStatus.Image = My.Resources.XButton
         End If
 
     End Sub
@@ -168,15 +168,15 @@ Partial Public Class frmMain
         ' A true Status is shown as connected in black; anything else is shown in red with the
         ' disconnected tooltip.
         If (Me._sapPingControl.Status) Then
-            Me.FifthStatusLabel.Text = EmbeddedStringReader.ReadString(20270)
-            Me.FifthStatusLabel.ToolTipText = EmbeddedStringReader.ReadString(29203)
-            Me.FifthStatusLabel.ForeColor = Color.Black
-            Me.FifthStatusLabel.Image = My.Resources.That
+            Me.tsslSAPStatus.Text = EmbeddedStringReader.ReadString(20270)
+            Me.tsslSAPStatus.ToolTipText = EmbeddedStringReader.ReadString(29203)
+            Me.tsslSAPStatus.ForeColor = Color.Black
+            Me.tsslSAPStatus.Image = My.Resources.That
         Else
-            Me.FifthStatusLabel.Text = EmbeddedStringReader.ReadString(20270)
-            Me.FifthStatusLabel.ToolTipText = EmbeddedStringReader.ReadString(29256)
-            Me.FifthStatusLabel.ForeColor = Color.Red
-            Me.FifthStatusLabel.Image = My.Resources.XButton
+            Me.tsslSAPStatus.Text = EmbeddedStringReader.ReadString(20270)
+            Me.tsslSAPStatus.ToolTipText = EmbeddedStringReader.ReadString(29256)
+            Me.tsslSAPStatus.ForeColor = Color.Red
+            Me.tsslSAPStatus.Image = My.Resources.XButton
         End If
 
     End Sub
@@ -187,7 +187,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub UpdateClock()
 
-        Me.ClockStatusLabel.Text = Date.Now.ToString()
+        Me.tsslDateTime.Text = Date.Now.ToString()
 
     End Sub
 
@@ -220,24 +220,24 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub ClearStatusDisplays()
 
-        Me.MessageLabel2.Text = ""
-        Me.MessageLabel2.ForeColor = Color.Black
-        Me.MessageLabel2.BackColor = Color.White
+        Me.lblSAPTx.Text = ""
+        Me.lblSAPTx.ForeColor = Color.Black
+        Me.lblSAPTx.BackColor = Color.White
 
-        Me.DetailLabel.Text = ""
-        Me.DetailLabel.ForeColor = Color.Black
-        Me.DetailLabel.BackColor = Color.White
+        Me.lblSAPRx.Text = ""
+        Me.lblSAPRx.ForeColor = Color.Black
+        Me.lblSAPRx.BackColor = Color.White
 
-        Me.FirstTextBox.Text = ""
-        Me.FirstTextBox.ForeColor = Color.Black
-        Me.FirstTextBox.BackColor = Color.White
+        Me.txtSAPLastReply.Text = ""
+        Me.txtSAPLastReply.ForeColor = Color.Black
+        Me.txtSAPLastReply.BackColor = Color.White
 
         ' This must come after the reset. It replaces only the text, so the fields keep the
         ' black-on-white colors set above.
         If (SettingsModule.Settings.DisableAII) Then
-            Me.MessageLabel2.Text = EmbeddedStringReader.ReadString(29346)
-            Me.DetailLabel.Text = EmbeddedStringReader.ReadString(29346)
-            Me.FirstTextBox.Text = EmbeddedStringReader.ReadString(29346)
+            Me.lblSAPTx.Text = EmbeddedStringReader.ReadString(29346)
+            Me.lblSAPRx.Text = EmbeddedStringReader.ReadString(29346)
+            Me.txtSAPLastReply.Text = EmbeddedStringReader.ReadString(29346)
         End If
 
     End Sub

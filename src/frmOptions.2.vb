@@ -44,23 +44,23 @@ Partial Public Class frmOptions
     Friend WithEvents UseDirectShipOnlyCheckBox As CheckBox
 
 
-    Private Sub PopulateOptions(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub PopulateOptions(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
 
         ' Each panel is enabled only when the view-only flag, taken as 1 or 0, equals its stored
         ' value, so the same flag can enable some panels and disable others.
-        GeneralPanel.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9488))
-        HostPanel.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9492))
-        PasswordPanel.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9496))
-        FilePanel.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9500))
-        ProgressPanel.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9504))
-        ConnectionPanel.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9508))
-        OptionsPanel.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9512))
+        pnlGeneral.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9488))
+        pnlSAPAII.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9492))
+        pnlDatabase.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9496))
+        pnlApplicator.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9500))
+        pnlRFID.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9504))
+        pnlDigitalIO.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9508))
+        pnlEmailNotification.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9512))
 
         ' The folder and file labels follow the database state and are disabled while it is
         ' closed.
-        FolderLabel.Enabled = DBManager.GetInstance.IsOpen
-        FileLabel.Enabled = FolderLabel.Enabled
+        lblDBNote.Enabled = DBManager.GetInstance.IsOpen
+        lblDBNoteText.Enabled = lblDBNote.Enabled
         Dim rsCodes As String() = SerialPort.GetPortNames()
         ' Sorting once before filling keeps the three port lists in the same order; with no ports
         ' present they stay empty.
@@ -68,9 +68,9 @@ Partial Public Class frmOptions
 
         Dim ier As String
         For Each ier In rsCodes
-            TopAppSerialPortComboBox.Items.Add(ier)
-            BottomAppSerialPortComboBox.Items.Add(ier)
-            DirectShipPrinterPortComboBox.Items.Add(ier)
+            cboTopAppSerialPorts.Items.Add(ier)
+            cboBottomAppSerialPort.Items.Add(ier)
+            cboDirectShipPort.Items.Add(ier)
 
         Next
 
@@ -81,7 +81,7 @@ Partial Public Class frmOptions
 
     End Sub
 
-    Private Sub ApplySettingsOnClose(ByVal sender As System.Object, ByVal e As FormClosingEventArgs)
+    Private Sub ApplySettingsOnClose(ByVal sender As System.Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         ' The reader is stopped before its address and antenna setup change and started again
         ' afterwards, so it runs with the saved settings.
@@ -109,11 +109,11 @@ Partial Public Class frmOptions
 
         ' The text is trimmed before the check; the box turns red on rejection and back to white
         ' on success.
-        If Not IsIPAddress(HostTextBox.Text.Trim(), EmbeddedDataReader.ReadInt32(9540), EmbeddedDataReader.ReadInt32(9544)) Then
-            HostTextBox.BackColor = Color.Red
+        If Not IsIPAddress(txtLineNum.Text.Trim(), EmbeddedDataReader.ReadInt32(9540), EmbeddedDataReader.ReadInt32(9544)) Then
+            txtLineNum.BackColor = Color.Red
 
         Else
-            HostTextBox.BackColor = Color.White
+            txtLineNum.BackColor = Color.White
         End If
 
     End Sub

@@ -7,28 +7,28 @@ Partial Public Class frmOptions
     Inherits Form
 
     Private Function ValidateLineNumber() As Boolean
-        If Not IsValidNumber(Trim(HostTextBox.Text), 0, 9999) Then
+        If Not IsValidNumber(Trim(txtLineNum.Text), 0, 9999) Then
             MsgBox("The Line Number is not valid number between 0 and 9999. " & _
                     "Please reenter the number and try saving the settings again.")
-            HostTextBox.Focus()
+            txtLineNum.Focus()
             Return False
         End If
 
-        If Not IsValidNumber(Trim(SapAiiPortTextBox.Text), 0, 99999) Then
+        If Not IsValidNumber(Trim(txtSAPAIIPort.Text), 0, 99999) Then
             MsgBox("The SAP AII Port is not valid port number between 0 and 99999. " & _
                     "Please reenter the port number and try saving the settings again.")
-            OptionsTabs.SelectedTab = DatabaseTab
-            SapAiiPortTextBox.Focus()
+            tcMain.SelectedTab = tpSAPAll
+            txtSAPAIIPort.Focus()
             Return False
         End If
 
         ' _dbConnectionText is set only after a successful connection test, so any edit since the
         ' last good test brings up this prompt. Answering No keeps the dialog open on the field.
-        If Trim(DbConnectionStringTextBox.Text) <> _dbConnectionText Then
+        If Trim(txtConnectionString.Text) <> _dbConnectionText Then
             If MsgBox("The database connection string has changed and has not been tested. " & _
                       "Do you want to save it anyway?", MsgBoxStyle.YesNo, "Database Connection") <> MsgBoxResult.Yes Then
-                OptionsTabs.SelectedTab = SecurityTab
-                DbConnectionStringTextBox.Focus()
+                tcMain.SelectedTab = tpDatabase
+                txtConnectionString.Focus()
                 Return False
             End If
         End If
@@ -39,53 +39,53 @@ Partial Public Class frmOptions
     Private Sub SaveToRegistrySettings()
         ' CInt throws on text that is not a number, so ValidateLineNumber must have returned True
         ' before this runs.
-        SettingsModule.Settings.LineNum = CInt(Trim(HostTextBox.Text))
+        SettingsModule.Settings.LineNum = CInt(Trim(txtLineNum.Text))
         ' Secondary is tested before primary. If neither radio button is checked, the value 3 is
         ' stored.
-        If SecondaryModeRadio.Checked Then
+        If radStandardShippingOnly.Checked Then
             SettingsModule.Settings.ShippingOptions = 1
-        ElseIf PrimaryModeRadio.Checked Then
+        ElseIf radConnectShipOnly.Checked Then
             SettingsModule.Settings.ShippingOptions = 2
         Else
             SettingsModule.Settings.ShippingOptions = 3
         End If
-        SettingsModule.Settings.SAPAIIServer = SapAiiServerTextBox.Text
+        SettingsModule.Settings.SAPAIIServer = txtSAPAIIServer.Text
         ' This relies on the port already passing the 0 to 99999 check in ValidateLineNumber.
-        SettingsModule.Settings.SAPAIIPort = CInt(SapAiiPortTextBox.Text)
-        SettingsModule.Settings.ProgisticsServer = ProgisticsServerTextBox.Text
+        SettingsModule.Settings.SAPAIIPort = CInt(txtSAPAIIPort.Text)
+        SettingsModule.Settings.ProgisticsServer = txtProgisticsServer.Text
 
         SettingsModule.Settings.DBConnectionString = _
-            Trim(DbConnectionStringTextBox.Text)
+            Trim(txtConnectionString.Text)
 
-        If TopAppSerialPortComboBox.SelectedItem IsNot Nothing Then
-            SettingsModule.Settings.TopAppSerialPortName = CStr(TopAppSerialPortComboBox.SelectedItem)
+        If cboTopAppSerialPorts.SelectedItem IsNot Nothing Then
+            SettingsModule.Settings.TopAppSerialPortName = CStr(cboTopAppSerialPorts.SelectedItem)
         Else
             SettingsModule.Settings.TopAppSerialPortName = Nothing
         End If
-        If BottomAppSerialPortComboBox.SelectedItem IsNot Nothing Then
-            SettingsModule.Settings.BottomAppSerialPortName = CStr(BottomAppSerialPortComboBox.SelectedItem)
+        If cboBottomAppSerialPort.SelectedItem IsNot Nothing Then
+            SettingsModule.Settings.BottomAppSerialPortName = CStr(cboBottomAppSerialPort.SelectedItem)
         Else
             SettingsModule.Settings.BottomAppSerialPortName = Nothing
         End If
-        SettingsModule.Settings.UseDualHeadedPrinter = UseDualHeadedPrinterCheckBox.Checked
-        SettingsModule.Settings.UseDirectShipOnly = UseDirectShipOnlyCheckBox.Checked
+        SettingsModule.Settings.UseDualHeadedPrinter = ChkUseDualHeadPrinter.Checked
+        SettingsModule.Settings.UseDirectShipOnly = ChkBoxUseDirectShipOnly.Checked
         ' With no selection the stored direct-ship port is left as it was. The top and bottom port
         ' names above are cleared to Nothing in that case.
-        If DirectShipPrinterPortComboBox.SelectedItem IsNot Nothing Then
-            SettingsModule.Settings.DirectShipPrinterPort = CStr(DirectShipPrinterPortComboBox.SelectedItem)
+        If cboDirectShipPort.SelectedItem IsNot Nothing Then
+            SettingsModule.Settings.DirectShipPrinterPort = CStr(cboDirectShipPort.SelectedItem)
         End If
 
-        SettingsModule.Settings.RFIDIP = RfidIpTextBox.Text
+        SettingsModule.Settings.RFIDIP = txtRFIDIPAdrs.Text
         ' CByte throws OverflowException for values outside 0 to 255, so both track bars must keep
         ' their range inside that.
-        SettingsModule.Settings.RFIDReadPower = CByte(RfidReadPowerTrackBar.Value)
-        SettingsModule.Settings.RFIDEnvironment = CByte(RfidEnvironmentTrackBar.Value)
-        SettingsModule.Settings.Antenna1Combined = Antenna1CombinedCheckBox.Checked
-        SettingsModule.Settings.Antenna2Combined = Antenna2CombinedCheckBox.Checked
-        SettingsModule.Settings.Antenna3Combined = Antenna3CombinedCheckBox.Checked
-        SettingsModule.Settings.Antenna4Combined = Antenna4CombinedCheckBox.Checked
+        SettingsModule.Settings.RFIDReadPower = CByte(trkRFIDPower.Value)
+        SettingsModule.Settings.RFIDEnvironment = CByte(trkRFIDEnvironment.Value)
+        SettingsModule.Settings.Antenna1Combined = chkAnt1c.Checked
+        SettingsModule.Settings.Antenna2Combined = chkAnt2c.Checked
+        SettingsModule.Settings.Antenna3Combined = chkAnt3c.Checked
+        SettingsModule.Settings.Antenna4Combined = chkAnt4c.Checked
 
-        SettingsModule.Settings.PLCIP = PlcIpTextBox.Text
+        SettingsModule.Settings.PLCIP = txtDIOIPAdrs.Text
 
         ' The config file is written once, after every field has been copied into Settings.
         Constants.UpdateConfigFile(SettingsModule.Settings)
@@ -142,7 +142,7 @@ Partial Public Class frmOptions
     ''' succeed. On failure the earlier tested value stays.
     ''' </summary>
     Private Sub IBMLogin()
-        Dim connStr As String = Trim(DbConnectionStringTextBox.Text())
+        Dim connStr As String = Trim(txtConnectionString.Text())
 
         Try
             Using conn As New SqlConnection
@@ -165,15 +165,15 @@ Partial Public Class frmOptions
     ''' selected, they are shown blank.
     ''' </summary>
     Private Sub UpdatePrinter2Tab()
-        StatusLabel2.Text = ""
-        Aesthetics.SetTooltip(StatusLabel2, CstrCLICK_TO_UPDATE)
+        lblTopAppSerialTestResult.Text = ""
+        Aesthetics.SetTooltip(lblTopAppSerialTestResult, CstrCLICK_TO_UPDATE)
 
-        DetailLabel.Text = ""
+        lblTopAppSerialTestResultData.Text = ""
 
         ' Look up the server name and TCP port for the selected bottom port
-        If BottomAppSerialPortComboBox.SelectedItem IsNot Nothing Then
+        If cboBottomAppSerialPort.SelectedItem IsNot Nothing Then
             Try
-                Dim port As String = Trim(CStr(BottomAppSerialPortComboBox.SelectedItem))
+                Dim port As String = Trim(CStr(cboBottomAppSerialPort.SelectedItem))
                 Dim serverName As String = Nothing
                 Dim portStr As String = Nothing
 
@@ -182,26 +182,26 @@ Partial Public Class frmOptions
                 Dim bFoundIt As Boolean = _bottomPrinterControl.TestCommPort(port, pcTARGET, serverName, portStr)
 
                 If bFoundIt = True Then
-                    StatusLabel2.Text = "Printer found"
-                    Aesthetics.SetTooltip(StatusLabel2, CstrCLICK_TO_UPDATE)
+                    lblTopAppSerialTestResult.Text = "Printer found"
+                    Aesthetics.SetTooltip(lblTopAppSerialTestResult, CstrCLICK_TO_UPDATE)
 
                     ' The result is shown as server:port, for example "PRN01:9100".
-                    DetailLabel.Text = serverName & ":" & portStr
+                    lblTopAppSerialTestResultData.Text = serverName & ":" & portStr
                 Else
-                    StatusLabel2.Text = CstrServerBLANK
-                    Aesthetics.SetTooltip(StatusLabel2, CstrCLICK_TO_EDIT)
-                    DetailLabel.Text = ""
+                    lblTopAppSerialTestResult.Text = CstrServerBLANK
+                    Aesthetics.SetTooltip(lblTopAppSerialTestResult, CstrCLICK_TO_EDIT)
+                    lblTopAppSerialTestResultData.Text = ""
                 End If
             Catch ex As Exception
-                StatusLabel2.Text = "Error."
-                Aesthetics.SetTooltip(StatusLabel2, CstrCLICK_TO_EDIT)
+                lblTopAppSerialTestResult.Text = "Error."
+                Aesthetics.SetTooltip(lblTopAppSerialTestResult, CstrCLICK_TO_EDIT)
                 ' The exception text is shown in the detail label, not in a message box.
-                DetailLabel.Text = ex.Message
+                lblTopAppSerialTestResultData.Text = ex.Message
             End Try
         End If
 
-        StatusLabel2.Visible = True
-        DetailLabel.Visible = True
+        lblTopAppSerialTestResult.Visible = True
+        lblTopAppSerialTestResultData.Visible = True
     End Sub
 
 End Class

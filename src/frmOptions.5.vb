@@ -17,8 +17,8 @@ Partial Public Class frmOptions
             End If
             ' Each label shows the Inputs word shifted and masked; d and PortFlip are not used
             ' here.
-            InputBitOneLabel.Text = CStr((Inputs >> EmbeddedDataReader.ReadInt32(9780)) And EmbeddedDataReader.ReadInt32(9784))
-            InputBitTwoLabel.Text = CStr((Inputs >> EmbeddedDataReader.ReadInt32(9788)) And EmbeddedDataReader.ReadInt32(9792))
+            lblProductEntry.Text = CStr((Inputs >> EmbeddedDataReader.ReadInt32(9780)) And EmbeddedDataReader.ReadInt32(9784))
+            lblProductExit.Text = CStr((Inputs >> EmbeddedDataReader.ReadInt32(9788)) And EmbeddedDataReader.ReadInt32(9792))
         Catch ex As Exception
             ' Errors are logged and not rethrown, so they never reach the code that raised the
             ' event.
@@ -34,37 +34,36 @@ Partial Public Class frmOptions
 
         ' Results are cleared first, so a skipped or failed test never leaves the previous result
         ' showing.
-        StatusLabel2.Text = ""
-        StatusLabel2.ForeColor = Color.Black
-        DetailLabel.Text = ""
+        lblTopAppSerialTestResult.Text = ""
+        lblTopAppSerialTestResult.ForeColor = Color.Black
+        lblTopAppSerialTestResultData.Text = ""
 
-        If Not TopAppSerialPortComboBox.SelectedItem Is Nothing Then
+        If Not cboTopAppSerialPorts.SelectedItem Is Nothing Then
             Try
-                ' CInt throws if the item is not numeric, and the catch shows that message.
-                Dim port As String = clsUtility.IntToComPort(CInt(TopAppSerialPortComboBox.SelectedItem))
+                Dim port As String = CStr(cboTopAppSerialPorts.SelectedItem)
                 Dim baud As String = Nothing
                 Dim printerVersion As String = Nothing
 
                 If _printerControl.TestCommPort(port, EmbeddedDataReader.ReadInt32(9752), baud, printerVersion) Then
-                    StatusLabel2.Text = EmbeddedStringReader.ReadString(34589)
-                    StatusLabel2.ForeColor = Color.Black
-                    DetailLabel.Text = baud & EmbeddedStringReader.ReadString(34652) & printerVersion
+                    lblTopAppSerialTestResult.Text = EmbeddedStringReader.ReadString(34589)
+                    lblTopAppSerialTestResult.ForeColor = Color.Black
+                    lblTopAppSerialTestResultData.Text = baud & EmbeddedStringReader.ReadString(34652) & printerVersion
                 Else
-                    StatusLabel2.Text = EmbeddedStringReader.ReadString(34661)
-                    StatusLabel2.ForeColor = Color.Red
-                    DetailLabel.Text = ""
+                    lblTopAppSerialTestResult.Text = EmbeddedStringReader.ReadString(34661)
+                    lblTopAppSerialTestResult.ForeColor = Color.Red
+                    lblTopAppSerialTestResultData.Text = ""
                 End If
 
             Catch ex As Exception
-                StatusLabel2.Text = EmbeddedStringReader.ReadString(34570)
-                StatusLabel2.ForeColor = Color.Red
-                DetailLabel.Text = ex.Message
+                lblTopAppSerialTestResult.Text = EmbeddedStringReader.ReadString(34570)
+                lblTopAppSerialTestResult.ForeColor = Color.Red
+                lblTopAppSerialTestResultData.Text = ex.Message
             End Try
         End If
 
         ' Visibility is set on every call, whatever the test result.
-        StatusLabel2.Visible = EmbeddedDataReader.ReadInt32(9756) <> 0
-        DetailLabel.Visible = EmbeddedDataReader.ReadInt32(9760) <> 0
+        lblTopAppSerialTestResult.Visible = EmbeddedDataReader.ReadInt32(9756) <> 0
+        lblTopAppSerialTestResultData.Visible = EmbeddedDataReader.ReadInt32(9760) <> 0
 
     End Sub
 
@@ -72,15 +71,15 @@ Partial Public Class frmOptions
 
 #Region "Printer Setup Tab"
 
-    Private Sub OnShowDetailsChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        BottomAppSerialPortComboBox.Enabled = UseDualHeadedPrinterCheckBox.Checked
+    Private Sub OnShowDetailsChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkUseDualHeadPrinter.CheckedChanged
+        cboBottomAppSerialPort.Enabled = ChkUseDualHeadPrinter.Checked
     End Sub
 
-    Private Sub OnPortSelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnPortSelectionChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboTopAppSerialPorts.SelectedIndexChanged
 
     End Sub
 
-    Private Sub OnFormShown(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnFormShown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 
     End Sub
 

@@ -350,10 +350,14 @@ Namespace My.Resources
             End Get
         End Property
 
-        ' Blank placeholder for the missing status image.
+        ' Placeholder for the missing status image: a plain limegreen square.
         Friend ReadOnly Property That() As Global.System.Drawing.Bitmap
             Get
-                Return New Global.System.Drawing.Bitmap(16, 16)
+                Dim Image As New Global.System.Drawing.Bitmap(16, 16)
+                Using Paint As Global.System.Drawing.Graphics = Global.System.Drawing.Graphics.FromImage(Image)
+                    Paint.Clear(Global.System.Drawing.Color.LimeGreen)
+                End Using
+                Return Image
             End Get
         End Property
 
@@ -364,10 +368,14 @@ Namespace My.Resources
             End Get
         End Property
 
-        ' Blank placeholder for the missing status image.
+        ' Placeholder for the missing status image: a plain red square.
         Friend ReadOnly Property XButton() As Global.System.Drawing.Bitmap
             Get
-                Return New Global.System.Drawing.Bitmap(16, 16)
+                Dim Image As New Global.System.Drawing.Bitmap(16, 16)
+                Using Paint As Global.System.Drawing.Graphics = Global.System.Drawing.Graphics.FromImage(Image)
+                    Paint.Clear(Global.System.Drawing.Color.Red)
+                End Using
+                Return Image
             End Get
         End Property
 
