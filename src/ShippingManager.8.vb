@@ -20,12 +20,12 @@ Partial Public Class ShippingManager
         Paused
         Complete
         Stopped
+        ManualPause
         ' A new manager is Ready, which is handled as Stopped (a run can be started); a run whose
         ' packages are all scanned (shipment split) is Complete.
         Ready = Stopped
         SHIPMENT_SPLIT = Complete
         eNormalRunning = Running
-        ManualPause
     End Enum
 
     Public Enum ShipEventTypes
@@ -43,21 +43,7 @@ Partial Public Class ShippingManager
         SAPReply
         PackageExit
         PackageExitComplete
-        ' The names the parts queue and handle; one event under two names is one value.
-        Initialize = InitComplete
-        Start = StartDelivery
-        StartShipping = StartDelivery
-        Pause = PauseDelivery
-        PauseShipping = PauseDelivery
-        [Resume] = ResumeDelivery
-        ResumeShipping = ResumeDelivery
-        StopShipping = StopDelivery
-        SAPReplyRead = SAPReply
-        SapReplyReceived = SAPReply
-        ReceivePrinterReply = LabelPrinted
-        ContinueShipPackage = LabelPrinted
         SerialScanned
-        MCCom = SerialScanned
         ScanTimeout
         WeightEnforcementPass
         PackageReady
@@ -75,6 +61,20 @@ Partial Public Class ShippingManager
         DebugStartLabel
         DebugSignalLabel
         FinalizeLabel
+        ' The names the parts queue and handle; one event under two names is one value.
+        Initialize = InitComplete
+        Start = StartDelivery
+        StartShipping = StartDelivery
+        Pause = PauseDelivery
+        PauseShipping = PauseDelivery
+        [Resume] = ResumeDelivery
+        ResumeShipping = ResumeDelivery
+        StopShipping = StopDelivery
+        SAPReplyRead = SAPReply
+        SapReplyReceived = SAPReply
+        ReceivePrinterReply = LabelPrinted
+        ContinueShipPackage = LabelPrinted
+        MCCom = SerialScanned
     End Enum
 
 

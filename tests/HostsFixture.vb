@@ -119,3 +119,27 @@ Public Class DropShipHostFixture
     End Sub
 
 End Class
+
+Public Class AllHostsFixture
+    Inherits HostsFixture
+
+    Public Sub New()
+        MyBase.New("sql sap rfid printer dio connectship", 8003)
+        With Global.Holders.SettingsModule.Settings
+            .LineNum = 1
+            .DBConnectionString = "Data Source=127.0.0.1;Initial Catalog=RFIDLive;User ID=outbound;Password=outbound"
+            .ADSIShippingDBConnectionString = "Data Source=127.0.0.1;Initial Catalog=ADSIShipping;User ID=outbound;Password=outbound"
+            .SAPAIIServer = "127.0.0.1"
+            .SAPAIIPort = 8002
+            .ProgisticsServer = "127.0.0.1"
+            .RFIDIP = "127.0.0.1"
+            .RFIDPort = 3000
+            .TopAppSerialPortName = "/tmp/ov-printer-top"
+            .BottomAppSerialPortName = "/tmp/ov-printer-bottom"
+            .DirectShipPrinterPort = "/tmp/ov-printer-direct"
+            .PLCIP = "127.0.0.2"
+        End With
+        System.Data.SqlClient.SqlConnection.ClearAllPools()
+    End Sub
+
+End Class

@@ -121,15 +121,18 @@ Public Class SapPingTests
         Dim changes As New Concurrent.BlockingCollection(Of Boolean)
         Dim handler As SAPPingControl.StatusChangedDelegate = Sub(s) changes.Add(s)
         AddHandler ping.StatusChanged, handler
+        ' A loop that an earlier test (the main window's close) stopped ends only after its
+        ' two-minute sleep, and Start is ignored until then.
+        Dim running = GetType(SAPPingControl).GetField("mIsRunning", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.True(SpinWait.SpinUntil(Function() Not CBool(running.GetValue(ping)), 150000))
         ping.Start()
         Try
-            Dim status As Boolean
-            Assert.True(changes.TryTake(status, 150000))
-            Assert.True(status)
-            Assert.True(ping.Status)
+            Assert.True(SpinWait.SpinUntil(Function() ping.Status, 150000))
             mHosts.Dispose()
-            Assert.True(changes.TryTake(status, 150000))
-            Assert.False(status)
+            Dim status As Boolean
+            Do
+                Assert.True(changes.TryTake(status, 150000))
+            Loop While status
         Finally
             ping.Stop()
             RemoveHandler ping.StatusChanged, handler

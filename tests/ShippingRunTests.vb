@@ -26,9 +26,10 @@ Public Class ShippingRunTests
         End If
     End Sub
 
-    Private Shared Function NextState() As String
-        Dim state As ShippingManager.RunStates
-        Return If(States.TryTake(state, 5000), state.ToString(), "none")
+    Private Shared Function NextState() As ShippingManager.RunStates
+        Dim state As ShippingManager.RunStates = CType(-1, ShippingManager.RunStates)
+        States.TryTake(state, 5000)
+        Return state
     End Function
 
     Private Shared Function Delivery() As List(Of DataTypes.OrderDetail)
@@ -40,18 +41,18 @@ Public Class ShippingRunTests
     <Fact>
     Public Sub RunControlsChangeTheState()
         Assert.True(Manager.Start(Delivery(), False))
-        Assert.Equal("Running", NextState())
+        Assert.Equal(ShippingManager.RunStates.Running, NextState())
         Manager.Pause()
-        Assert.Equal("Paused", NextState())
+        Assert.Equal(ShippingManager.RunStates.Paused, NextState())
         Assert.Null(Manager.PauseMessage)
         Manager.Resume()
-        Assert.Equal("Running", NextState())
+        Assert.Equal(ShippingManager.RunStates.Running, NextState())
         Manager.Stop()
-        Assert.Equal("Stopped", NextState())
+        Assert.Equal(ShippingManager.RunStates.Stopped, NextState())
         Assert.True(Manager.Start(Delivery(), False))
-        Assert.Equal("Running", NextState())
+        Assert.Equal(ShippingManager.RunStates.Running, NextState())
         Manager.Stop()
-        Assert.Equal("Stopped", NextState())
+        Assert.Equal(ShippingManager.RunStates.Stopped, NextState())
     End Sub
 
     ' The reader scans on while paused only when allow skip (input 0) is on; the auto-advance input
@@ -59,21 +60,21 @@ Public Class ShippingRunTests
     <Fact>
     Public Sub AllowSkipFollowsOnlyItsOwnInput()
         Assert.True(Manager.Start(Delivery(), False))
-        Assert.Equal("Running", NextState())
+        Assert.Equal(ShippingManager.RunStates.Running, NextState())
         mHosts.Command("input 1 on")
         Threading.Thread.Sleep(1000)
         Manager.Pause()
-        Assert.Equal("Paused", NextState())
+        Assert.Equal(ShippingManager.RunStates.Paused, NextState())
         Assert.False(Reader.AutoScanning)
         Manager.Resume()
-        Assert.Equal("Running", NextState())
+        Assert.Equal(ShippingManager.RunStates.Running, NextState())
         mHosts.Command("input 0 on")
         Threading.Thread.Sleep(1000)
         Manager.Pause()
-        Assert.Equal("Paused", NextState())
+        Assert.Equal(ShippingManager.RunStates.Paused, NextState())
         Assert.True(Reader.AutoScanning)
         Manager.Stop()
-        Assert.Equal("Stopped", NextState())
+        Assert.Equal(ShippingManager.RunStates.Stopped, NextState())
     End Sub
 
 End Class
