@@ -264,10 +264,11 @@ End Class
 Partial Public Class ShippingManager
 
     ''' <summary>
-    ''' Brings an order's line items up to the quantities SAP has already recorded for its
-    ''' delivery (the document items' actual quantities).
+    ''' Adds an order to the run's orders and brings its line items up to the quantities SAP has
+    ''' already recorded for its delivery (the document items' actual quantities).
     ''' </summary>
     Public Shared Sub amendWithSAPData(ByVal AllOrders As List(Of DataTypes.OrderDetail), ByVal Order As DataTypes.OrderDetail)
+        AllOrders.Add(Order)
         Dim deliveryItems As List(Of DataTypes.DeliveryItem) = Nothing
         Dim errText As String = Nothing
         If Not SAPDelivery.GetInstance().GetDocumentItems(Order.DelDoc.DocNum, deliveryItems, errText) Then Return

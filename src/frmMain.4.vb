@@ -267,7 +267,7 @@ Partial Public Class frmMain
 
         LoadOrders()
 
-        SetSelectedIndex(3)
+        SetSelectedIndex(0)
     End Sub
 
     ''' <summary>

@@ -26,20 +26,35 @@ Public Class MainWindowTests
         Return parent.Controls.OfType(Of Button)().Concat(parent.Controls.Cast(Of Control)().SelectMany(AddressOf ButtonsOf))
     End Function
 
-    ' Answers the next modal dialog as a person would: presses its button with that result.
-    Private Shared Sub AnswerNextDialog(ByVal answer As DialogResult)
-        Dim Answerer As New Timer With {.Interval = 200}
-        AddHandler Answerer.Tick, Sub()
-                                      For Each Open As Form In Application.OpenForms
-                                          If Open.Modal Then
-                                              For Each Choice As Button In ButtonsOf(Open)
-                                                  If Choice.DialogResult = answer Then Answerer.Stop() : Choice.PerformClick() : Return
-                                              Next
-                                          End If
-                                      Next
-                                  End Sub
-        Answerer.Start()
+    ' Acts on the next modal dialogs in turn, as a person would, while the window's handler waits.
+    Private Shared Sub OnDialogs(ByVal ParamArray actions() As Action(Of Form))
+        Dim pending As New Queue(Of Action(Of Form))(actions)
+        Dim handled As New HashSet(Of Form)
+        Dim watcher As New Timer With {.Interval = 200}
+        AddHandler watcher.Tick, Sub()
+                                     For Each open As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                         If open.Modal AndAlso open.Visible AndAlso handled.Add(open) Then
+                                             If pending.Count = 1 Then watcher.Stop()
+                                             pending.Dequeue()(open)
+                                             Return
+                                         End If
+                                     Next
+                                 End Sub
+        watcher.Start()
     End Sub
+
+    Private Shared Function Press(ByVal answer As DialogResult) As Action(Of Form)
+        Return Sub(dialog) ButtonsOf(dialog).First(Function(b) b.DialogResult = answer).PerformClick()
+    End Function
+
+    Private Shared Function EnterDocNum(ByVal number As String) As Action(Of Form)
+        Return Sub(dialog)
+                   Dim entry = DirectCast(dialog, frmEnterDocNum)
+                   entry.DocNumTextBox.Text = number
+                   entry.AddButton.PerformClick()
+                   entry.StartButton.PerformClick()
+               End Sub
+    End Function
 
     ' The window opens with the line number and the devices' statuses connected; an input on
     ' the I/O base shows on the entry sensor; closing, answered Yes, stops the devices and closes the database.
@@ -57,13 +72,63 @@ Public Class MainWindowTests
         mHosts.Command("input 8 on")
         Assert.True(PumpUntil(Function() window.lblProductEntry.ImageIndex = 1, 10))
 
-        AnswerNextDialog(DialogResult.Yes)
+        OnDialogs(Press(DialogResult.Yes))
         window.Close()
         Assert.True(PumpUntil(Function() window.IsDisposed, 10))
         ' The printers' monitor threads end after their last poll (up to a 2 s reply wait), as
         ' they do before the program's process exits.
         Threading.Thread.Sleep(3000)
         Assert.False(DBManager.GetInstance().IsOpen)
+    End Sub
+
+    ' Start with one delivery number: after SAP's first ping the delivery is fetched, its order
+    ' and line items are listed and the run starts; Stop, answered "stop now", ends it, and the
+    ' short order's prompt is answered Yes (force-complete in SAP).
+    <Fact>
+    Public Sub StartListsTheDeliveryAndStopEndsTheRun()
+        Dim window As New frmMain()
+        window.Show()
+        Try
+            Assert.True(PumpUntil(Function() SAPPingControl.GetInstance().Status AndAlso window.tsslRFIDStatus.ForeColor = Drawing.Color.Black, 280))
+            OnDialogs(Press(DialogResult.OK), EnterDocNum("0080000001"))
+            window.btnStartStop.PerformClick()
+            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
+            Assert.Equal("0080000001", window.lvwOrders.Items.Cast(Of ListViewItem)().Single().Text)
+            Assert.Equal({"100001", "100002", "100003"}, window.lvwLineItems.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text))
+
+            OnDialogs(Press(DialogResult.OK), Press(DialogResult.Yes))
+            window.btnStartStop.PerformClick()
+            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+        Finally
+            OnDialogs(Press(DialogResult.Yes))
+            window.Close()
+            PumpUntil(Function() window.IsDisposed, 10)
+            Threading.Thread.Sleep(3000)
+        End Try
+    End Sub
+
+    ' Start with no line number is refused with the line-number message before anything runs.
+    <Fact>
+    Public Sub StartWithoutALineNumberIsRefused()
+        Dim window As New frmMain()
+        window.Show()
+        Global.Holders.SettingsModule.Settings.LineNum = 0
+        Dim message As String = Nothing
+        Try
+            OnDialogs(Sub(dialog)
+                          message = String.Join(" ", dialog.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)()).Select(Function(c) c.Text))
+                          Press(DialogResult.OK)(dialog)
+                      End Sub)
+            window.btnStartStop.PerformClick()
+            Assert.Contains(String.Format(Global.Outbound_Verify.My.Resources.frmMain_ErrLineNumMissing, 0), message)
+            Assert.Equal(ShippingManager.RunStates.Stopped, ShippingManager.GetInstance().State)
+        Finally
+            Global.Holders.SettingsModule.Settings.LineNum = 1
+            OnDialogs(Press(DialogResult.Yes))
+            window.Close()
+            PumpUntil(Function() window.IsDisposed, 10)
+            Threading.Thread.Sleep(3000)
+        End Try
     End Sub
 
 End Class

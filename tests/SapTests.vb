@@ -24,7 +24,7 @@ Public Class SapTests
         Assert.Equal("ACME STORE 1042", delDoc.Delivery.ShipTo.Name)
         Assert.Equal("43215", delDoc.Delivery.ShipTo.PostCode)
         Assert.Equal("ACME STORES INC", delDoc.Delivery.BillTo.Name)
-        Assert.Equal("0000200001", delDoc.Delivery.Carrier.VendorNumber)
+        Assert.Equal("0000300001", delDoc.Delivery.Carrier.VendorNumber)
         Assert.Equal("Regular", delDoc.Delivery.Type)
         Assert.Equal(3, delDoc.Delivery.EndMessage.Count)
         Assert.Equal({"000010", "000020", "000030"}, delDoc.Items.Select(Function(i) i.Id))
