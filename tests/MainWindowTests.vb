@@ -107,6 +107,37 @@ Public Class MainWindowTests
         End Try
     End Sub
 
+    ' A batch id starts both of its deliveries; selecting the second order shows its line items;
+    ' Pause and Resume change the run's state.
+    <Fact>
+    Public Sub BatchIdStartsBothDeliveriesAndPauseResumes()
+        Dim window As New frmMain()
+        window.Show()
+        Try
+            Assert.True(PumpUntil(Function() SAPPingControl.GetInstance().Status AndAlso window.tsslRFIDStatus.ForeColor = Drawing.Color.Black, 280))
+            OnDialogs(Press(DialogResult.OK), EnterDocNum("BATCH01"))
+            window.btnStartStop.PerformClick()
+            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
+            Assert.Equal({"0080000001", "0080000002"}, window.lvwOrders.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text))
+            window.lvwOrders.Items(1).Selected = True
+            Assert.True(PumpUntil(Function() window.lvwLineItems.Items.Count = 2, 5))
+
+            window.btnPauseResume.PerformClick()
+            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Paused, 10))
+            window.btnPauseResume.PerformClick()
+            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
+
+            OnDialogs(Press(DialogResult.OK), Press(DialogResult.No))
+            window.btnStartStop.PerformClick()
+            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+        Finally
+            OnDialogs(Press(DialogResult.Yes))
+            window.Close()
+            PumpUntil(Function() window.IsDisposed, 10)
+            Threading.Thread.Sleep(3000)
+        End Try
+    End Sub
+
     ' Start with no line number is refused with the line-number message before anything runs.
     <Fact>
     Public Sub StartWithoutALineNumberIsRefused()
