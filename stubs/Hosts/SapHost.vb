@@ -114,7 +114,8 @@ Public Class SapHost
         ns.AddNamespace("p", "urn:epcglobal:pml:xsd:1")
         Dim obsId As String = pml.SelectSingleNode("//p:observation/p:id/@rid", ns).Value
         Dim command As String = pml.SelectSingleNode("//p:observation/p:command", ns).InnerText
-        Dim readerId As String = pml.SelectSingleNode("//p:readers/p:reader/@rid", ns).Value
+        ' A load or force-complete names its reader in the document's upd label instead.
+        Dim readerId As String = If(pml.SelectSingleNode("//p:readers/p:reader/@rid", ns), pml.SelectSingleNode("//p:upd/@label", ns))?.Value
         Dim tags As Integer = pml.SelectNodes("//p:aii", ns).Count
         Program.Log("sap", String.Format("observation {0} from {1}: command ""{2}"", {3} tag(s)", obsId, readerId, command, tags))
         Respond(context, "<html><body></body></html>")
