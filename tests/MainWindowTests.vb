@@ -26,10 +26,11 @@ Public Class MainWindowTests
         Return parent.Controls.OfType(Of Button)().Concat(parent.Controls.Cast(Of Control)().SelectMany(AddressOf ButtonsOf))
     End Function
 
-    ' Acts on the next modal dialogs in turn, as a person would, while the window's handler waits.
+    ' Acts on the next modal dialogs opened after this call, in turn, as a person would, while the
+    ' window's handler waits.
     Private Shared Sub OnDialogs(ByVal ParamArray actions() As Action(Of Form))
         Dim pending As New Queue(Of Action(Of Form))(actions)
-        Dim handled As New HashSet(Of Form)
+        Dim handled As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim watcher As New Timer With {.Interval = 200}
         AddHandler watcher.Tick, Sub()
                                      For Each open As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -130,6 +131,38 @@ Public Class MainWindowTests
             OnDialogs(Press(DialogResult.OK), Press(DialogResult.No))
             window.btnStartStop.PerformClick()
             Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+        Finally
+            OnDialogs(Press(DialogResult.Yes))
+            window.Close()
+            PumpUntil(Function() window.IsDisposed, 10)
+            Threading.Thread.Sleep(3000)
+        End Try
+    End Sub
+
+    ' Options opened from the main window shows the saved settings; a line number out of range
+    ' keeps it open (its message answered OK); Cancel closes it and keeps the settings.
+    <Fact>
+    Public Sub OptionsShowsTheSettingsAndCancelKeepsThem()
+        Dim window As New frmMain()
+        window.Show()
+        Dim shownLineNum As String = Nothing
+        Dim keptOpen As Boolean
+        Try
+            OnDialogs(Sub(dialog)
+                          Dim options = DirectCast(dialog, frmOptions)
+                          shownLineNum = options.txtLineNum.Text
+                          options.txtLineNum.Text = "10000"
+                          options.txtSAPAIIServer.Text = "elsewhere"
+                          OnDialogs(Sub(message) message.DialogResult = DialogResult.OK)
+                          options.btnOK.PerformClick()
+                          keptOpen = options.Visible
+                          options.btnCancel.PerformClick()
+                      End Sub)
+            window.btnOptions.PerformClick()
+            Assert.Equal("1", shownLineNum)
+            Assert.True(keptOpen)
+            Assert.Equal(1, Global.Holders.SettingsModule.Settings.LineNum)
+            Assert.Equal("127.0.0.1", Global.Holders.SettingsModule.Settings.SAPAIIServer)
         Finally
             OnDialogs(Press(DialogResult.Yes))
             window.Close()
