@@ -140,6 +140,9 @@ Public Class AllHostsFixture
             .PLCIP = "127.0.0.2"
         End With
         System.Data.SqlClient.SqlConnection.ClearAllPools()
+        ' A database test class leaves the managers open on its own stand-in, stopped since.
+        DBManager.GetInstance().CloseDatabase()
+        DBManager2.GetInstance().CloseDatabase()
     End Sub
 
 End Class

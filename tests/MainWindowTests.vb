@@ -57,8 +57,26 @@ Public Class MainWindowTests
                End Sub
     End Function
 
+    ' Closes the window, its exit prompt answered Yes. The printers' monitor threads end after
+    ' their last poll (up to a 2 s reply wait), as they do before the program's process exits.
+    Private Shared Sub CloseAnsweringYes(ByVal window As frmMain)
+        OnDialogs(Press(DialogResult.Yes))
+        window.Close()
+        PumpUntil(Function() window.IsDisposed, 10)
+        Threading.Thread.Sleep(3000)
+    End Sub
+
+    ' After SAP's first ping, Start with the delivery or batch typed in the document dialog.
+    Private Shared Sub StartRun(ByVal window As frmMain, ByVal docNum As String)
+        Assert.True(PumpUntil(Function() SAPPingControl.GetInstance().Status AndAlso window.tsslRFIDStatus.ForeColor = Drawing.Color.Black, 280))
+        OnDialogs(Press(DialogResult.OK), EnterDocNum(docNum))
+        window.btnStartStop.PerformClick()
+        Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
+    End Sub
+
     ' The window opens with the line number and the devices' statuses connected; an input on
-    ' the I/O base shows on the entry sensor; closing, answered Yes, stops the devices and closes the database.
+    ' the I/O base shows on the entry sensor; closing, answered Yes, stops the devices and closes
+    ' the database.
     <Fact>
     Public Sub WindowShowsTheStationAndClosesItsDevices()
         Dim window As New frmMain()
@@ -73,12 +91,8 @@ Public Class MainWindowTests
         mHosts.Command("input 8 on")
         Assert.True(PumpUntil(Function() window.lblProductEntry.ImageIndex = 1, 10))
 
-        OnDialogs(Press(DialogResult.Yes))
-        window.Close()
-        Assert.True(PumpUntil(Function() window.IsDisposed, 10))
-        ' The printers' monitor threads end after their last poll (up to a 2 s reply wait), as
-        ' they do before the program's process exits.
-        Threading.Thread.Sleep(3000)
+        CloseAnsweringYes(window)
+        Assert.True(window.IsDisposed)
         Assert.False(DBManager.GetInstance().IsOpen)
     End Sub
 
@@ -90,10 +104,7 @@ Public Class MainWindowTests
         Dim window As New frmMain()
         window.Show()
         Try
-            Assert.True(PumpUntil(Function() SAPPingControl.GetInstance().Status AndAlso window.tsslRFIDStatus.ForeColor = Drawing.Color.Black, 280))
-            OnDialogs(Press(DialogResult.OK), EnterDocNum("0080000001"))
-            window.btnStartStop.PerformClick()
-            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
+            StartRun(window, "0080000001")
             Assert.Equal("0080000001", window.lvwOrders.Items.Cast(Of ListViewItem)().Single().Text)
             Assert.Equal({"100001", "100002", "100003"}, window.lvwLineItems.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text))
 
@@ -101,10 +112,7 @@ Public Class MainWindowTests
             window.btnStartStop.PerformClick()
             Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
         Finally
-            OnDialogs(Press(DialogResult.Yes))
-            window.Close()
-            PumpUntil(Function() window.IsDisposed, 10)
-            Threading.Thread.Sleep(3000)
+            CloseAnsweringYes(window)
         End Try
     End Sub
 
@@ -115,10 +123,7 @@ Public Class MainWindowTests
         Dim window As New frmMain()
         window.Show()
         Try
-            Assert.True(PumpUntil(Function() SAPPingControl.GetInstance().Status AndAlso window.tsslRFIDStatus.ForeColor = Drawing.Color.Black, 280))
-            OnDialogs(Press(DialogResult.OK), EnterDocNum("BATCH01"))
-            window.btnStartStop.PerformClick()
-            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
+            StartRun(window, "BATCH01")
             Assert.Equal({"0080000001", "0080000002"}, window.lvwOrders.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text))
             window.lvwOrders.Items(1).Selected = True
             Assert.True(PumpUntil(Function() window.lvwLineItems.Items.Count = 2, 5))
@@ -132,10 +137,7 @@ Public Class MainWindowTests
             window.btnStartStop.PerformClick()
             Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
         Finally
-            OnDialogs(Press(DialogResult.Yes))
-            window.Close()
-            PumpUntil(Function() window.IsDisposed, 10)
-            Threading.Thread.Sleep(3000)
+            CloseAnsweringYes(window)
         End Try
     End Sub
 
@@ -164,10 +166,7 @@ Public Class MainWindowTests
             Assert.Equal(1, Global.Holders.SettingsModule.Settings.LineNum)
             Assert.Equal("127.0.0.1", Global.Holders.SettingsModule.Settings.SAPAIIServer)
         Finally
-            OnDialogs(Press(DialogResult.Yes))
-            window.Close()
-            PumpUntil(Function() window.IsDisposed, 10)
-            Threading.Thread.Sleep(3000)
+            CloseAnsweringYes(window)
         End Try
     End Sub
 
@@ -188,10 +187,7 @@ Public Class MainWindowTests
             Assert.Equal(ShippingManager.RunStates.Stopped, ShippingManager.GetInstance().State)
         Finally
             Global.Holders.SettingsModule.Settings.LineNum = 1
-            OnDialogs(Press(DialogResult.Yes))
-            window.Close()
-            PumpUntil(Function() window.IsDisposed, 10)
-            Threading.Thread.Sleep(3000)
+            CloseAnsweringYes(window)
         End Try
     End Sub
 
