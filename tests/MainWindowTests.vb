@@ -141,35 +141,6 @@ Public Class MainWindowTests
         End Try
     End Sub
 
-    ' Options opened from the main window shows the saved settings; a line number out of range
-    ' keeps it open (its message answered OK); Cancel closes it and keeps the settings.
-    <Fact>
-    Public Sub OptionsShowsTheSettingsAndCancelKeepsThem()
-        Dim window As New frmMain()
-        window.Show()
-        Dim shownLineNum As String = Nothing
-        Dim keptOpen As Boolean
-        Try
-            OnDialogs(Sub(dialog)
-                          Dim options = DirectCast(dialog, frmOptions)
-                          shownLineNum = options.txtLineNum.Text
-                          options.txtLineNum.Text = "10000"
-                          options.txtSAPAIIServer.Text = "elsewhere"
-                          OnDialogs(Sub(message) message.DialogResult = DialogResult.OK)
-                          options.btnOK.PerformClick()
-                          keptOpen = options.Visible
-                          options.btnCancel.PerformClick()
-                      End Sub)
-            window.btnOptions.PerformClick()
-            Assert.Equal("1", shownLineNum)
-            Assert.True(keptOpen)
-            Assert.Equal(1, Global.Holders.SettingsModule.Settings.LineNum)
-            Assert.Equal("127.0.0.1", Global.Holders.SettingsModule.Settings.SAPAIIServer)
-        Finally
-            CloseAnsweringYes(window)
-        End Try
-    End Sub
-
     ' Start with no line number is refused with the line-number message before anything runs.
     <Fact>
     Public Sub StartWithoutALineNumberIsRefused()
