@@ -12,17 +12,8 @@ Imports System.Xml
 Public Class ConnectShipHost
 
     Public Shared Sub Start()
-        Dim listener As New HttpListener()
-        listener.Prefixes.Add("http://127.0.0.1:8003/Progistics/XML_Processor/Server/")
-        listener.Start()
+        Program.ServeHttp("http://127.0.0.1:8003/Progistics/XML_Processor/Server/", AddressOf Serve)
         Program.Log("connectship", "listening on http://127.0.0.1:8003/Progistics/XML_Processor/Server/XMLProcDLL.asp")
-        Dim t As New Thread(Sub()
-                                While True
-                                    Dim context = listener.GetContext()
-                                    ThreadPool.QueueUserWorkItem(Sub(state) Serve(context))
-                                End While
-                            End Sub) With {.IsBackground = True}
-        t.Start()
     End Sub
 
     Private Shared Sub Serve(ByVal context As HttpListenerContext)

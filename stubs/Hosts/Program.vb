@@ -39,6 +39,20 @@ Module Program
         Thread.Sleep(Timeout.Infinite)
     End Sub
 
+    ''' <summary>Serves HTTP requests under the prefix, each on a pool thread.</summary>
+    Public Sub ServeHttp(ByVal prefix As String, ByVal serve As Action(Of Net.HttpListenerContext))
+        Dim listener As New Net.HttpListener()
+        listener.Prefixes.Add(prefix)
+        listener.Start()
+        Dim t As New Thread(Sub()
+                                While True
+                                    Dim context = listener.GetContext()
+                                    ThreadPool.QueueUserWorkItem(Sub(state) serve(context))
+                                End While
+                            End Sub) With {.IsBackground = True}
+        t.Start()
+    End Sub
+
     Public Sub Log(ByVal host As String, ByVal text As String)
         SyncLock ConsoleLock
             Console.WriteLine(host & ": " & text)

@@ -23,18 +23,9 @@ Public Class SapHost
     Private Shared mMessageId As Integer
 
     Public Shared Sub Start()
-        Dim listener As New HttpListener()
-        listener.Prefixes.Add("http://127.0.0.1:8002/")
-        listener.Start()
+        Program.ServeHttp("http://127.0.0.1:8002/", AddressOf Serve)
         Program.Commands("refuse") = Sub(args) mRefuseNext = True
         Program.Log("sap", "listening on http://127.0.0.1:8002/")
-        Dim t As New Thread(Sub()
-                                While True
-                                    Dim context = listener.GetContext()
-                                    ThreadPool.QueueUserWorkItem(Sub(state) Serve(context))
-                                End While
-                            End Sub) With {.IsBackground = True}
-        t.Start()
     End Sub
 
     Private Shared Sub Serve(ByVal context As HttpListenerContext)
