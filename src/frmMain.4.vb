@@ -129,7 +129,7 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' ShippingOptions 0 means ConnectShip mode and 1 means manual mode. Any other value is
+    ''' ShippingOptions 0 means standard shipping only and 1 ConnectShip only. Any other value is
     ''' neither, so the per-order mode checks in StartShipping reject nothing.
     ''' </summary>
     Private ReadOnly Property IsConnectShipEnabled() As Boolean

@@ -51,6 +51,7 @@ Partial Public Class frmOptions
         ' value, so the same flag can enable some panels and disable others.
         pnlGeneral.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9488))
         pnlSAPAII.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9492))
+        pnlProgistics.Enabled = Not _isViewOnly
         pnlDatabase.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9496))
         pnlApplicator.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9500))
         pnlRFID.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9504))
@@ -85,7 +86,7 @@ Partial Public Class frmOptions
 
         ' The reader is stopped before its address and antenna setup change and started again
         ' afterwards, so it runs with the saved settings.
-        _readerControl.Stop()
+        _readerControl.StopWithWait()
         _readerControl.IPAddress = SettingsModule.Settings.RFIDIP
 
         ' Only read power and environment come from the saved settings; the other three arguments

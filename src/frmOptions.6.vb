@@ -24,11 +24,12 @@ Partial Public Class frmOptions
 End Class
 
 ''' <summary>
-''' How the station ships: values of the ShippingOptions setting.
+''' How the station ships: values of the ShippingOptions setting, as frmMain reads them; any
+''' other value ships both.
 ''' </summary>
 Public Enum ShippingOption
-    PARCELTECH = 1
-    PROGRESS_GCS = 2
+    PARCELTECH = 0
+    PROGRESS_GCS = 1
 End Enum
 
 ''' <summary>

@@ -134,9 +134,9 @@ Public Class AllHostsFixture
             .ProgisticsServer = "127.0.0.1"
             .RFIDIP = "127.0.0.1"
             .RFIDPort = 3000
-            .TopAppSerialPortName = "/tmp/ov-printer-top"
-            .BottomAppSerialPortName = "/tmp/ov-printer-bottom"
-            .DirectShipPrinterPort = "/tmp/ov-printer-direct"
+            .TopAppSerialPortName = "/dev/ttyUSB-ov-top"
+            .BottomAppSerialPortName = "/dev/ttyUSB-ov-bottom"
+            .DirectShipPrinterPort = "/dev/ttyUSB-ov-direct"
             .PLCIP = "127.0.0.2"
         End With
         System.Data.SqlClient.SqlConnection.ClearAllPools()

@@ -58,12 +58,18 @@ Public Class MainWindowTests
     End Function
 
     ' Closes the window, its exit prompt answered Yes. The printers' monitor threads end after
-    ' their last poll (up to a 2 s reply wait), as they do before the program's process exits.
+    ' their last poll (up to a 2 s reply wait); their ports stay open until the program's process
+    ' exits, so here they are closed as that exit would, and the next window's printers get their
+    ' own replies.
     Private Shared Sub CloseAnsweringYes(ByVal window As frmMain)
         OnDialogs(Press(DialogResult.Yes))
         window.Close()
         PumpUntil(Function() window.IsDisposed, 10)
         Threading.Thread.Sleep(3000)
+        Const Hidden = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        For Each printer In {"_primaryPrinter", "_secondaryPrinter", "_directShipPrinter"}.Select(Function(name) GetType(frmMain).GetField(name, Hidden).GetValue(window))
+            DirectCast(GetType(PrinterControl).GetField("CommPort", Hidden).GetValue(printer), ZebraComm).Close()
+        Next
     End Sub
 
     ' After SAP's first ping, Start with the delivery or batch typed in the document dialog.
@@ -132,6 +138,116 @@ Public Class MainWindowTests
             Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Paused, 10))
             window.btnPauseResume.PerformClick()
             Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
+
+            OnDialogs(Press(DialogResult.OK), Press(DialogResult.No))
+            window.btnStartStop.PerformClick()
+            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+        Finally
+            CloseAnsweringYes(window)
+        End Try
+    End Sub
+
+    ' Options from the main window shows the saved settings; a line number of 0 or an SAP port
+    ' that is not a number keeps it open; OK saves the line number, SAP server and an antenna's
+    ' active state to the config file and a new dialog shows them; Cancel keeps them.
+    <Fact>
+    Public Sub OptionsOkSavesTheSettingsAndCancelKeepsThem()
+        Dim window As New frmMain()
+        window.Show()
+        Dim settings = Global.Holders.SettingsModule.Settings
+        Dim shown As New List(Of String), keptOpen As New List(Of Boolean)
+        Try
+            OnDialogs(Sub(dialog)
+                          Dim options = DirectCast(dialog, frmOptions)
+                          shown.Add(options.txtLineNum.Text & " " & options.txtSAPAIIServer.Text)
+                          For Each entry In {({"0", "8002"}), ({"7", "80x"})}
+                              options.txtLineNum.Text = entry(0)
+                              options.txtSAPAIIPort.Text = entry(1)
+                              OnDialogs(Sub(message) message.DialogResult = DialogResult.OK)
+                              options.btnOK.PerformClick()
+                              keptOpen.Add(options.Visible)
+                          Next
+                          options.txtSAPAIIPort.Text = "8002"
+                          options.txtSAPAIIServer.Text = "localhost"
+                          options.chkAnt2a.Checked = True
+                          options.btnOK.PerformClick()
+                      End Sub)
+            window.btnOptions.PerformClick()
+            settings.Reload()
+            Assert.Equal({"1 127.0.0.1"}, shown)
+            Assert.Equal({True, True}, keptOpen)
+            Assert.Equal({"7", "localhost", "True"}, {CStr(settings.LineNum), settings.SAPAIIServer, CStr(settings.Antenna2Active)})
+
+            OnDialogs(Sub(dialog)
+                          Dim options = DirectCast(dialog, frmOptions)
+                          shown.Add(options.txtLineNum.Text & " " & options.txtSAPAIIServer.Text & " " & options.chkAnt2a.Checked)
+                          options.txtLineNum.Text = "8"
+                          options.btnCancel.PerformClick()
+                      End Sub)
+            window.btnOptions.PerformClick()
+            Assert.Equal("7 localhost True", shown.Last())
+            Assert.Equal(7, settings.LineNum)
+        Finally
+            settings.LineNum = 1 : settings.SAPAIIServer = "127.0.0.1" : settings.Antenna2Active = False
+            settings.Save()
+            CloseAnsweringYes(window)
+        End Try
+    End Sub
+
+    ' In Options: the database test succeeds on the stand-in's catalogue and fails on a wrong one;
+    ' the printer test on the stand-in's port reports the printer; an input switched on the I/O
+    ' stand-in shows on its tab.
+    <Fact>
+    Public Sub OptionsTestsTheDatabasePrinterAndInputs()
+        Dim window As New frmMain()
+        window.Show()
+        Dim captions As New List(Of String)
+        Dim printer As String = Nothing, exitInput As Boolean
+        Try
+            Assert.True(PumpUntil(Function() window.tsslPrinterStatus.ForeColor = Drawing.Color.Black AndAlso window.tsslDigitalIOStatus.ForeColor = Drawing.Color.Black, 20))
+            OnDialogs(Sub(dialog)
+                          Dim options = DirectCast(dialog, frmOptions)
+                          options.tcMain.SelectedTab = options.tpDatabase
+                          For Each catalogue In {"RFIDLive", "Nowhere"}
+                              options.txtConnectionString.Text = options.txtConnectionString.Text.Replace("RFIDLive", catalogue)
+                              OnDialogs(Sub(message)
+                                            captions.Add(message.Text)
+                                            message.DialogResult = DialogResult.OK
+                                        End Sub)
+                              options.btnTestConnStr.PerformClick()
+                          Next
+                          options.tcMain.SelectedTab = options.tpApplicator
+                          options.btnAppTestSerialPort.PerformClick()
+                          printer = options.lblTopAppSerialTestResultData.Text
+                          options.tcMain.SelectedTab = options.tpDigitalIO
+                          mHosts.Command("input 12 on")
+                          exitInput = PumpUntil(Function() options.lblProductExit.Text = "1", 10)
+                          options.btnCancel.PerformClick()
+                      End Sub)
+            window.btnOptions.PerformClick()
+            Assert.Equal({"Database Connection", "Error."}, captions)
+            Assert.StartsWith("ZT230-200dpi,V72.19.15Z", printer)
+            Assert.True(exitInput)
+        Finally
+            mHosts.Command("input 12 off")
+            CloseAnsweringYes(window)
+        End Try
+    End Sub
+
+    ' Options opened during a run is view-only: its sections are disabled.
+    <Fact>
+    Public Sub OptionsDuringARunIsViewOnly()
+        Dim window As New frmMain()
+        window.Show()
+        Dim enabledPanels As Integer = -1
+        Try
+            StartRun(window, "0080000002")
+            OnDialogs(Sub(dialog)
+                          enabledPanels = DirectCast(dialog, frmOptions).tcMain.TabPages.Cast(Of TabPage)().Count(Function(page) page.Controls.Cast(Of Control)().Any(Function(c) c.Enabled))
+                          DirectCast(dialog, frmOptions).btnCancel.PerformClick()
+                      End Sub)
+            window.btnOptions.PerformClick()
+            Assert.Equal(0, enabledPanels)
 
             OnDialogs(Press(DialogResult.OK), Press(DialogResult.No))
             window.btnStartStop.PerformClick()

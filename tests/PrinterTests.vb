@@ -30,7 +30,7 @@ Public Class PrinterTests
 
     <Fact>
     Public Sub TwoLabelsArriveInOrderAndEachIsReportedPrinted()
-        Dim printer = StartPrinter("/tmp/ov-printer-top")
+        Dim printer = StartPrinter("/dev/ttyUSB-ov-top")
         Try
             printer.SendLabelFormat("^XA^FO50,50^FDCarton 1^FS^XZ")
             printer.SendLabelFormat(Text.Encoding.ASCII.GetBytes("^XA^FO50,50^FDCarton 2^FS^XZ"))
@@ -45,7 +45,7 @@ Public Class PrinterTests
 
     <Fact>
     Public Sub PaperOutKeepsTheQueueUntilItIsCleared()
-        Dim printer = StartPrinter("/tmp/ov-printer-bottom")
+        Dim printer = StartPrinter("/dev/ttyUSB-ov-bottom")
         Try
             mHosts.Command("paper bottom out")
             Threading.Thread.Sleep(300)
@@ -53,7 +53,7 @@ Public Class PrinterTests
             Threading.Thread.Sleep(1500)
             Assert.Equal(1, printer.GetQueueCount())
             Dim id As String = Nothing, status As String = Nothing
-            Assert.True(printer.TestCommPort("/tmp/ov-printer-bottom", id, status))
+            Assert.True(printer.TestCommPort("/dev/ttyUSB-ov-bottom", id, status))
             Assert.Equal("1", status.Split(","c)(1))
             Assert.Equal(0, mEvents.Count)
 
@@ -69,7 +69,7 @@ Public Class PrinterTests
     Public Sub TestCommPortGivesTheHostIdAndStatusOrFalse()
         Dim printer As New PrinterControl
         Dim id As String = Nothing, status As String = Nothing
-        Assert.True(printer.TestCommPort("/tmp/ov-printer-direct", id, status))
+        Assert.True(printer.TestCommPort("/dev/ttyUSB-ov-direct", id, status))
         Assert.StartsWith("ZT230", id)
         Assert.StartsWith("030,0,0,", status)
         Assert.False(printer.TestCommPort("/tmp/ov-no-such-port", id, status))

@@ -1,7 +1,8 @@
 ' Stand-in for the three Zebra label printers (top, bottom, direct ship) on serial ports: socat
-' makes a pseudo serial port pair for each; the program's ends are /tmp/ov-printer-top,
-' /tmp/ov-printer-bottom and /tmp/ov-printer-direct (the settings TopAppSerialPortName,
-' BottomAppSerialPortName, DirectShipPrinterPort), and this stand-in holds the other ends. Each
+' makes a pseudo serial port pair for each; the program's ends are /dev/ttyUSB-ov-top,
+' /dev/ttyUSB-ov-bottom and /dev/ttyUSB-ov-direct (the settings TopAppSerialPortName,
+' BottomAppSerialPortName, DirectShipPrinterPort; under /dev/ttyUSB so that the serial port list
+' shows them, which needs root), and this stand-in holds the other ends in /tmp. Each
 ' printer answers ~HI (host identification) and ~HS (host status, its three lines as the ZPL
 ' manual gives them) in lines framed CR ... LF, cancels its buffer on ~JA, and takes each
 ' ^XA ... ^XZ format into its buffer; it prints one buffered format every half second unless its
@@ -27,14 +28,14 @@ Public Class PrinterHost
         AddHandler AppDomain.CurrentDomain.ProcessExit, Sub(s, e) StopSocat()
         AddHandler Console.CancelKeyPress, Sub(s, e) StopSocat()
         For Each name In {"top", "bottom", "direct"}
-            Dim link As String = "/tmp/ov-printer-" & name
-            File.Delete(link) : File.Delete(link & ".host")
-            mSocat.Add(Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={0}.host", link)) With {.UseShellExecute = False}))
+            Dim link As String = "/dev/ttyUSB-ov-" & name, hostEnd As String = "/tmp/ov-printer-" & name & ".host"
+            File.Delete(link) : File.Delete(hostEnd)
+            mSocat.Add(Process.Start(New ProcessStartInfo("socat", String.Format("pty,raw,echo=0,link={0} pty,raw,echo=0,link={1}", link, hostEnd)) With {.UseShellExecute = False}))
             For attempt = 1 To 50
-                If File.Exists(link & ".host") AndAlso File.Exists(link) Then Exit For
+                If File.Exists(hostEnd) AndAlso File.Exists(link) Then Exit For
                 Thread.Sleep(100)
             Next
-            mPrinters(name) = New PrinterHost(name, link & ".host")
+            mPrinters(name) = New PrinterHost(name, hostEnd)
             Program.Log("printer", name & " on " & link)
         Next
         Program.Commands("paper") = Sub(args) mPrinters(args(0)).SetState(paperOut:=args(1).ToLowerInvariant() = "out", paused:=Nothing)
