@@ -61,6 +61,15 @@ Partial Public Class ShippingManager
         DebugStartLabel
         DebugSignalLabel
         FinalizeLabel
+        ' The simulation's events (SimulationManager).
+        NothingToDo
+        ScanGTIN
+        SendSCC
+        SendSAPReply
+        RemoveBox
+        RemoveBoxLast
+        ClearAlarmGTIN
+        ClearAlarmBoxType
         ' The names the parts queue and handle; one event under two names is one value.
         Initialize = InitComplete
         Start = StartDelivery
