@@ -5,7 +5,7 @@ Partial Public Class frmOptions
     Inherits System.Windows.Forms.Form
 
     Private Sub ValidateLineNumberEntry(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtLineNum.Leave
-        ' The text is rewritten through CInt only after EnsureValidValue accepts it, so " 007"
+        ' The text is rewritten through CInt only after IsValidNumber accepts it, so " 007"
         ' becomes "7". On rejection the entry is left exactly as typed.
         If IsValidNumber(txtLineNum.Text.Trim(), EmbeddedDataReader.ReadInt32(9548), EmbeddedDataReader.ReadInt32(9552)) Then txtLineNum.Text = CInt(txtLineNum.Text.Trim()).ToString()
     End Sub
