@@ -4,7 +4,7 @@
 ' antennas 1 to 4 as connected, keeps four input and four output pins, and reports the tags that
 ' are presented on the console: "tag <24 or 16 hex digits> [antenna 1-4]" puts a tag in the field
 ' for the reads of the next two seconds; "pin <1-4> on|off" sets an input pin; "drop" closes
-' the program's connection.
+' the program's connections (every one still open).
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -27,6 +27,7 @@ Public Class RfidReaderHost
     Private Shared mFraming As Dictionary(Of Integer, Integer)
     Private Shared ReadOnly mLock As New Object
     Private Shared mClient As Socket
+    Private Shared ReadOnly mConnections As New List(Of Socket)
     ' Per antenna 1-4: power, environment, combined, tag protocol, write power.
     Private Shared ReadOnly mParameters(3)() As Byte
     Private Shared mInputs As Byte, mOutputs As Byte, mMonitoredInputs As Byte
@@ -49,6 +50,7 @@ Public Class RfidReaderHost
                                     Dim client As Socket = listener.AcceptSocket()
                                     SyncLock mLock
                                         mClient = client
+                                        mConnections.Add(client)
                                     End SyncLock
                                     Program.Log("rfid", "program connected")
                                     Dim worker As New Thread(Sub() Serve(client)) With {.IsBackground = True}
@@ -129,6 +131,9 @@ Public Class RfidReaderHost
         Catch ex As IOException
         Catch ex As ObjectDisposedException
         End Try
+        SyncLock mLock
+            mConnections.Remove(client)
+        End SyncLock
         Program.Log("rfid", "program disconnected")
     End Sub
 
@@ -245,7 +250,15 @@ Public Class RfidReaderHost
 
     Private Shared Sub Drop()
         SyncLock mLock
-            If mClient IsNot Nothing Then mClient.Close()
+            ' Shutdown first, so that the program sees its connection end at once, also while a
+            ' Serve thread is blocked reading it.
+            For Each connection In mConnections
+                Try
+                    connection.Shutdown(SocketShutdown.Both)
+                Catch ex As SocketException
+                End Try
+                connection.Close()
+            Next
             mClient = Nothing
         End SyncLock
     End Sub
