@@ -80,6 +80,13 @@ Public Class MainWindowTests
         Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
     End Sub
 
+    ' Stop, answered "stop now", then the short order's prompt answered as given; the run stops.
+    Private Shared Sub StopRun(ByVal window As frmMain, ByVal shortOrderAnswer As DialogResult)
+        OnDialogs(Press(DialogResult.OK), Press(shortOrderAnswer))
+        window.btnStartStop.PerformClick()
+        Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+    End Sub
+
     ' The window opens with the line number and the devices' statuses connected; an input on
     ' the I/O base shows on the entry sensor; closing, answered Yes, stops the devices and closes
     ' the database.
@@ -114,9 +121,7 @@ Public Class MainWindowTests
             Assert.Equal("0080000001", window.lvwOrders.Items.Cast(Of ListViewItem)().Single().Text)
             Assert.Equal({"100001", "100002", "100003"}, window.lvwLineItems.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text))
 
-            OnDialogs(Press(DialogResult.OK), Press(DialogResult.Yes))
-            window.btnStartStop.PerformClick()
-            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+            StopRun(window, DialogResult.Yes)
         Finally
             CloseAnsweringYes(window)
         End Try
@@ -139,9 +144,7 @@ Public Class MainWindowTests
             window.btnPauseResume.PerformClick()
             Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Running, 10))
 
-            OnDialogs(Press(DialogResult.OK), Press(DialogResult.No))
-            window.btnStartStop.PerformClick()
-            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+            StopRun(window, DialogResult.No)
         Finally
             CloseAnsweringYes(window)
         End Try
@@ -249,9 +252,7 @@ Public Class MainWindowTests
             window.btnOptions.PerformClick()
             Assert.Equal(0, enabledPanels)
 
-            OnDialogs(Press(DialogResult.OK), Press(DialogResult.No))
-            window.btnStartStop.PerformClick()
-            Assert.True(PumpUntil(Function() ShippingManager.GetInstance().State = ShippingManager.RunStates.Stopped, 10))
+            StopRun(window, DialogResult.No)
         Finally
             CloseAnsweringYes(window)
         End Try
