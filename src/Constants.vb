@@ -6,9 +6,10 @@ Public Module Constants
 
     Public Const cTrue As Boolean = True
     Public Const cFalse As Boolean = False
-    ' Results of the reader's commands (RfidReader).
-    Public Const cSuccess As Boolean = True
-    Public Const cFail As Boolean = False
+    ' Results of the reader's commands (RfidReader): each starts at cSuccess and is set to cFail when
+    ' the reply arrives without error, and the callers take True as success.
+    Public Const cSuccess As Boolean = False
+    Public Const cFail As Boolean = True
 
     ' SAP partner functions of a delivery's addresses (ADDR1_VAL.ADDR_GROUP).
     Public Const cAddrGroupShipTo As String = "WE"

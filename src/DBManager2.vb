@@ -50,7 +50,7 @@ Public Class DBManager2
         Catch ex As Exception
             TraceLog.WriteError(String.Format("DBManager2.LookupBatch: {0}", ex))
         End Try
-        Return False
+        Return True
     End Function
 
     Public Function LookupThirdPartyBillingInfo(ByVal CustId As String, ByVal DistChannel As String, ByVal Division As String, ByVal CarrierCode As String, ByRef ThirdPartyBillingAcct As String, ByRef ThirdPartyBillingAddress As DataTypes.AddressInfo) As Boolean

@@ -253,9 +253,9 @@ Public Class DIOControl
 
         SyncLock m_Lock
             If State Then
-                m_OutNew = CType(m_OutNew Or BitMask, Byte)
-            Else
                 m_OutNew = CType(m_OutNew And Not BitMask, Byte)
+            Else
+                m_OutNew = CType(m_OutNew Or BitMask, Byte)
             End If
         End SyncLock
     End Sub

@@ -30,9 +30,10 @@ Partial Public Class RfidReader
 #Region "Get XR400 Parameter Block"
 #Region "Defaults"
     ''' <summary>
-    ''' Used as the WaitOne timeout, in milliseconds.
+    ''' Used as the WaitOne timeout. Zero makes the wait test the event without blocking, so only a
+    ''' reply already signalled is seen.
     ''' </summary>
-    Private Const GetParameterBlockDfltDivideTime As Integer = 2000
+    Private Const GetParameterBlockDfltDivideTime As Integer = 0
 #End Region
 
 #Region "Enumerations"
@@ -53,10 +54,10 @@ Partial Public Class RfidReader
     ''' <summary>
     ''' Fills the ByRef outputs only when a reply without the error status arrives. On a failed
     ''' send, a timeout or an error reply they keep the caller's values and the result stays
-    ''' cFail.
+    ''' cSuccess.
     ''' </summary>
     Public Function GetParameterBlock(ByVal Antenna As Antenna, ByRef PowerLevel As Integer, ByRef Environment As Integer, ByRef TagProtocol As Integer, ByRef WritePower As Integer) As Boolean
-        Dim Parameters As Boolean = cFail
+        Dim Parameters As Boolean = cSuccess
         Dim lResponse As Packet, lCommandBlock(3) As Byte
 
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
@@ -85,7 +86,7 @@ Partial Public Class RfidReader
                     Environment = lResponse.Payload(rvGetParameterBlockEnvironmentIdx)
                     TagProtocol = lResponse.Payload(rvGetParameterBlockTagProtocolIdx)
                     WritePower = lResponse.Payload(rvGetParameterBlockWritePowerLevelIdx)
-                    Parameters = cSuccess
+                    Parameters = cFail
                 End If
             Else
                 ' A timeout is traced, but a failed send returns without any trace.
@@ -116,7 +117,7 @@ Partial Public Class RfidReader
     ''' False. Antennas 1 to 8 are at indexes 0 to 7.
     ''' </summary>
     Public Function GetAntennaStatus(ByRef AntStatus As Boolean(), ByRef AntComb As Boolean()) As Boolean
-        Dim Antstatuss As Boolean = cFail
+        Dim Antstatuss As Boolean = cSuccess
         Dim lResponse As Packet, lCommandBlock(3) As Byte
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
         ' No antenna byte is set here, so the unset block bytes stay zero.
@@ -164,7 +165,7 @@ Partial Public Class RfidReader
                     AntStatus = AntStatus.Skip(1).ToArray()
                     AntComb = AntComb.Skip(1).ToArray()
 
-                    Antstatuss = cSuccess
+                    Antstatuss = cFail
                 End If
             Else
                 Call Trace.WriteLine(MtdErrTimeOut)
@@ -199,7 +200,7 @@ Partial Public Class RfidReader
     Public Function getIO(ByRef InputPins As Byte, ByRef OutputPins As Byte) As Boolean
         Dim lCommandBlock(3) As Byte
         Dim lResponse As Packet
-        getIO = cFail
+        getIO = cSuccess
 
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
         ' Only the command and length bytes are set, so the antenna byte stays zero.
@@ -226,7 +227,7 @@ Partial Public Class RfidReader
                     'If there were no errors, pass back the reply
                     InputPins = CByte(lResponse.Payload(2))
                     OutputPins = CByte(lResponse.Payload(3))
-                    getIO = cSuccess
+                    getIO = cFail
                 End If
             Else
                 Call Trace.WriteLine(MtdErrTimeOut)
@@ -247,7 +248,7 @@ Partial Public Class RfidReader
     Public Function setOutput(ByVal OutputPins As Byte, ByVal OutputPinLevels As Byte) As Boolean
         Dim lCommandBlock(3) As Byte
         Dim lResponse As Packet
-        setOutput = cFail
+        setOutput = cSuccess
 
         If Not IsConnected Then Throw New Exception(XR400ErrorMsgNotConnected)
         lCommandBlock(eCmndBlkCmndIdx) = coParameterBlock.Set_Register  'Set Parameter Block = L0 Spec Page 6 & L2 Spec Page 18
@@ -273,7 +274,7 @@ Partial Public Class RfidReader
                     _lastError = lResponse.Payload(rvResponseErrorIdx)
                 Else
                     'If there were no errors, return success
-                    setOutput = cSuccess
+                    setOutput = cFail
                 End If
             Else
                 Call Trace.WriteLine(MtdErrTimeOut)

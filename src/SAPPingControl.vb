@@ -69,7 +69,7 @@ Public Class SAPPingControl
                 Dim NewValue As String = Nothing
                 Try
                     Dim clientId As Integer = GetSAPClientId()
-                    mWSPing.Url = "http://" + SettingsModule.Settings.SAPAIIServer + ":" + SettingsModule.Settings.SAPAIIPort.ToString + "/XISOAPAdapter/MessageServlet?channel=:" + "INT_AII:S_INT_DATA_SAP_AII_FROM_AP:SAP_AII_PING_SEND:SAP_AII_PING_DATA_RECEIVE:RECEIVE;mshcn=SAPRQ2;qos=BE&praLoc=ServiceMappingEntry:1eb907b4-4a7b-3bb5-d1b0-07320cfdd1f6&TokenName=sapopu-token&prxTmt=120000&srvAck=true&willFrc=true&prxRqt=202&sap-client=" + clientId.ToString
+                    mWSPing.Url = "http://" + SettingsModule.Settings.SAPAIIServer + ":" + SettingsModule.Settings.SAPAIIPort.ToString + "/XISOAPAdapter/MessageServlet?channel=:" + "INT_AII:S_INT_DATA_SAP_AII_FROM_AP:SAP_AII_PING_SEND:SAP_AII_PING_DATA_RECEIVE:RECEIVE;mshcn=SAPRQ2;qos=BE&praLoc=ServiceMappingEntry:1eb907b4-4a7b-3bb5-d1b0-07320cfdd1f6&TokenName=sapopu-token&prxTmt=120000&srvAck=true&willFrc=true&prxRqt=202&" + clientId.ToString
                     NewValue = mWSPing.StatusPingIn()
                 Catch ex As Exception
                 End Try
@@ -95,9 +95,9 @@ Public Class SAPPingControl
         End Try
     End Sub
     Private Function GetSAPClientId() As Integer
-        If (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWSTG.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPTEST.NEX.CORP.PVT") Then
+        If (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWSTG.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "saptest.nex.corp.pvt") Then
             Return 110
-        ElseIf (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWDEV.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPDEV.NEX.CORP.PVT") Then
+        ElseIf (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWDEV.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "sapdev.nex.corp.pvt") Then
             Return 100
         Else
             Return 000

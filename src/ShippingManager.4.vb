@@ -252,16 +252,11 @@ Partial Public Class ShippingManager
         End If
     End Sub
     Private Sub RaiseStatusChanged()
-        ' The local copy keeps the handler from becoming Nothing between the check and the invoke.
         RaiseEvent StatusChange(Me)
     End Sub
 #End Region
 
 #End Region
-
-End Class
-
-Partial Public Class ShippingManager
 
     ''' <summary>
     ''' Adds an order to the run's orders and brings its line items up to the quantities SAP has

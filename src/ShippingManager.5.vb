@@ -174,8 +174,6 @@ Partial Public Class ShippingManager
         pack.GenerateObsId()
         Me.LogPackageDetail("", pack)
 
-        ' Copy the delegate first so a handler removed between the check and the call cannot leave
-        ' it Nothing.
         RaiseEvent PackageComplete(Me, pack)
 
     End Sub

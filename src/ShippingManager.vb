@@ -65,13 +65,13 @@ Partial Public Class ShippingManager
 
 
     ''' <summary>
-    ''' Ready, ManualPause, Complete and Stopped count as inactive; every other state is active, and
-    ''' Start is refused while active.
+    ''' Ready, ManualPause and Complete count as inactive; every other state is active, and Start is
+    ''' refused while active.
     ''' </summary>
     Public ReadOnly Property IsActive() As Boolean
         Get
             Select Case State
-                Case RunStates.ManualPause, RunStates.Complete, RunStates.Ready, RunStates.Stopped
+                Case RunStates.ManualPause, RunStates.Complete, RunStates.Ready
                     Return False
                 Case Else
                     Return True

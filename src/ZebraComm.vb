@@ -342,11 +342,12 @@ Public Class ZebraComm
 				Return
 			End If
 			Try
-				Dim dir = "C:\OV_truck\" + "Device Diagnostics"
+				Dim dir = "C:\OV_truck\" + " Device Diagnostics"
 				Dim filePrefix As String = "BurnInTestLogs_"
 				Dim date_and_time = DateTime.Now
-				' Writes from the same day append to one file.
-				Dim filename = (filePrefix & " " & date_and_time.ToString("yyyy-MM-dd") & ".txt")
+				' "mm" is minutes, so writes from the same day with the same minute value append
+				' to one file.
+				Dim filename = (filePrefix & " " & date_and_time.ToString("yyyy-MM-dd mm") & ".txt")
 				Dim str As String = ""
 				Dim strbytes As String = ""
 				Dim strchars As String = ""

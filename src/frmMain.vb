@@ -199,17 +199,14 @@ Partial Public Class frmMain
         Me.btnStartStop.Location = New System.Drawing.Point(8, 8)
         Me.btnStartStop.Size = New System.Drawing.Size(130, 60)
         Me.btnStartStop.Image = Holders.Images.StartGreen
-        Me.btnStartStop.Text = "Start"
         Me.btnStartStop.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
         Me.btnPauseResume.Location = New System.Drawing.Point(146, 8)
         Me.btnPauseResume.Size = New System.Drawing.Size(130, 60)
         Me.btnPauseResume.Image = Holders.Images.PauseBlue
-        Me.btnPauseResume.Text = "Pause"
         Me.btnPauseResume.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
         Me.btnSkipLineItem.Location = New System.Drawing.Point(284, 8)
         Me.btnSkipLineItem.Size = New System.Drawing.Size(130, 60)
         Me.btnSkipLineItem.Image = Holders.Images.SkipBlue
-        Me.btnSkipLineItem.Text = "Skip Line Item"
         Me.btnSkipLineItem.TextImageRelation = System.Windows.Forms.TextImageRelation.ImageBeforeText
         Me.btnPrintLastLabel.Location = New System.Drawing.Point(422, 8)
         Me.btnPrintLastLabel.Size = New System.Drawing.Size(130, 60)
@@ -408,11 +405,6 @@ Partial Public Class frmMain
         'Status bar: reader, printers, digital I/O, database, SAP, clock
         '
         Me.ssStatus.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsslRFIDStatus, Me.tsslPrinterStatus, Me.tsslDigitalIOStatus, Me.tsslDatabaseStatus, Me.tsslSAPStatus, Me.tsslDateTime})
-        Me.tsslRFIDStatus.Text = "Reader"
-        Me.tsslPrinterStatus.Text = "Printers"
-        Me.tsslDigitalIOStatus.Text = "Digital I/O"
-        Me.tsslDatabaseStatus.Text = "Database"
-        Me.tsslSAPStatus.Text = "SAP"
         Me.tsslDateTime.Spring = True
         Me.tsslDateTime.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         Me.tmrPeriodic.Interval = 1000

@@ -51,7 +51,6 @@ Partial Public Class frmOptions
         ' value, so the same flag can enable some panels and disable others.
         pnlGeneral.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9488))
         pnlSAPAII.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9492))
-        pnlProgistics.Enabled = Not _isViewOnly
         pnlDatabase.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9496))
         pnlApplicator.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9500))
         pnlRFID.Enabled = (If(_isViewOnly, 1, 0) = EmbeddedDataReader.ReadInt32(9504))

@@ -95,8 +95,8 @@ Partial Public Class frmOptions
     End Sub
 
     ''' <summary>
-    ''' Settings are written and the dialog closes only when ConfirmSettings returns True. Otherwise
-    ''' the form stays open with the entries intact.
+    ''' Settings are written and the dialog closes only when ValidateLineNumber returns True.
+    ''' Otherwise the form stays open with the entries intact.
     ''' </summary>
     Private Sub OnOkButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         If ValidateLineNumber() Then

@@ -7,8 +7,8 @@ Partial Public Class frmOptions
     Inherits Form
 
     Private Function ValidateLineNumber() As Boolean
-        If Not IsValidNumber(Trim(txtLineNum.Text), 1, 9999) Then
-            MsgBox("The Line Number is not valid number between 1 and 9999. " & _
+        If Not IsValidNumber(Trim(txtLineNum.Text), 0, 9999) Then
+            MsgBox("The Line Number is not valid number between 0 and 9999. " & _
                     "Please reenter the number and try saving the settings again.")
             txtLineNum.Focus()
             Return False
@@ -84,10 +84,6 @@ Partial Public Class frmOptions
         SettingsModule.Settings.Antenna2Combined = chkAnt2c.Checked
         SettingsModule.Settings.Antenna3Combined = chkAnt3c.Checked
         SettingsModule.Settings.Antenna4Combined = chkAnt4c.Checked
-        SettingsModule.Settings.Antenna1Active = chkAnt1a.Checked
-        SettingsModule.Settings.Antenna2Active = chkAnt2a.Checked
-        SettingsModule.Settings.Antenna3Active = chkAnt3a.Checked
-        SettingsModule.Settings.Antenna4Active = chkAnt4a.Checked
 
         SettingsModule.Settings.PLCIP = txtDIOIPAdrs.Text
 

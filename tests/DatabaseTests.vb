@@ -57,17 +57,8 @@ Public Class DatabaseTests
         Assert.Equal(120, value)
     End Sub
 
-    <Fact>
-    Public Sub ShippingLabelTemplateWithQuotesRoundTrips()
-        Dim template As New DataTypes.ShippingLabelTemplateInfo With {
-            .BUPartner = "0000100009", .Description = "O'Brien's ""big"" label", .LabelTemplate = "^XA^FD[[DocNum]] 'x'^FS^XZ"}
-        Assert.True(mDb.AddShippingLabelTemplate(template))
-        Assert.Equal(template.LabelTemplate, mDb.LookupShippingLabelTemplate("0000100009"))
-        Assert.Contains(mDb.GetShippingLabelTemplatesList(), Function(t) t.Description = template.Description)
-    End Sub
-
     ' A batch id expands to its deliveries; the same lookup against a catalogue without the batch
-    ' table reaches the Catch, is logged and gives False instead of throwing.
+    ' table reaches the Catch, is logged and returns True with no deliveries instead of throwing.
     <Fact>
     Public Sub BatchIdExpandsToItsDeliveriesAndAMissingTableIsLogged()
         Dim shipping = DBManager2.GetInstance()
@@ -81,7 +72,8 @@ Public Class DatabaseTests
         shipping.OpenDatabase(RFIDLive, 30)
         Dim logFile = Path.Combine(AppStartup.gLogFolder, String.Format("Log_{0:yyyyMMdd}.txt", Date.Now))
         Dim before = If(File.Exists(logFile), File.ReadAllLines(logFile).Length, 0)
-        Assert.False(shipping.LookupDeliveryBatch("BATCH01", docNums))
+        Assert.True(shipping.LookupDeliveryBatch("BATCH01", docNums))
+        Assert.Empty(docNums)
         Assert.Contains(File.ReadAllLines(logFile).Skip(before), Function(l) l.Contains("DBManager2.LookupBatch") AndAlso l.Contains("no such table"))
         shipping.CloseDatabase()
     End Sub

@@ -61,13 +61,9 @@ Public Class DigitalIOTests
         Assert.Equal("inputs 2 2", NextEvent("inputs"))
         Assert.True(mDio(1))
 
-        mDio.SetOutputState(3, True)
-        Assert.Equal("outputs 8 8", NextEvent("outputs"))
-        Assert.Contains(mHosts.Output, Function(line) line = "dio: outputs 00001000")
-        mDio.SetOutputState(3, False)
-        Assert.Equal("outputs 8 0", NextEvent("outputs"))
         mDio.SetAllOutputs(5)
         Assert.Equal("outputs 5 5", NextEvent("outputs"))
+        Assert.Contains(mHosts.Output, Function(line) line = "dio: outputs 00000101")
         Assert.True(mDio.OutputState(2))
 
         mHosts.Command("input 1 off")

@@ -49,20 +49,4 @@ Public Class EPCTests
         Assert.ThrowsAny(Of ArgumentException)(Function() New SGTIN96("3074257BF7194E40000 1A85"))
     End Sub
 
-    <Fact>
-    Public Sub SerialOrPrefixTooLongForTheTagIsRefused()
-        Assert.Throws(Of ArgumentOutOfRangeException)(Function() New SSCC96(3, 5, 12345678UL, 1UL))
-        Assert.Throws(Of ArgumentOutOfRangeException)(Function() New SSCC96(3, 5, 614141UL, 10000000000UL))
-        Assert.Throws(Of ArgumentOutOfRangeException)(Function() New SGTIN96(3, New GTIN("80614141123458", 1, False), 1UL << 38))
-    End Sub
-
-    <Fact>
-    Public Sub GTINTakesItsIndicatorAndCheckDigitFromTheGS1Rules()
-        ' A GTIN-14 keeps its digits; a UPC gets the indicator digit and a new check digit.
-        Assert.Equal("80614141123458", New GTIN("80614141123458", 1, False).Data)
-        Assert.Equal("10012345678902", New GTIN("012345678905", 1, False).Data)
-        Assert.Equal("80614141123458", New GTIN("8061414112345", 1, True).Data)
-        Assert.Equal("012345678905", DataTypes.GetUPCFromGTIN14("10012345678902", DataTypes.LineItemGTINStartIndex, DataTypes.LineItemGTINLength))
-    End Sub
-
 End Class

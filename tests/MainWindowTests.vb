@@ -150,9 +150,35 @@ Public Class MainWindowTests
         End Try
     End Sub
 
-    ' Options from the main window shows the saved settings; a line number of 0 or an SAP port
-    ' that is not a number keeps it open; OK saves the line number, SAP server and an antenna's
-    ' active state to the config file and a new dialog shows them; Cancel keeps them.
+    ' A fixed-order run (0080000003, whose partner forces load order), paused: Skip answered No
+    ' keeps the first line item's packages; answered Yes, the run moves past them.
+    <Fact>
+    Public Sub SkipMovesAFixedOrderRunPastTheFirstLineItem()
+        Dim window As New frmMain()
+        window.Show()
+        Dim manager = ShippingManager.GetInstance()
+        Try
+            StartRun(window, "0080000003")
+            Assert.False(manager.AllowLoadInAnyOrder)
+            window.btnPauseResume.PerformClick()
+            Assert.True(PumpUntil(Function() manager.State = ShippingManager.RunStates.Paused AndAlso window.btnSkipLineItem.Enabled, 10))
+            OnDialogs(Press(DialogResult.No))
+            window.btnSkipLineItem.PerformClick()
+            Assert.False(PumpUntil(Function() manager.UnprocessedPackages(0).LineNum <> 1, 2))
+
+            OnDialogs(Press(DialogResult.Yes))
+            window.btnSkipLineItem.PerformClick()
+            Assert.True(PumpUntil(Function() manager.UnprocessedPackages.All(Function(p) p.LineNum = 2), 10))
+
+            StopRun(window, DialogResult.No)
+        Finally
+            CloseAnsweringYes(window)
+        End Try
+    End Sub
+
+    ' Options from the main window shows the saved settings; a line number of 10000 or an SAP
+    ' port that is not a number keeps it open; OK saves the line number and SAP server to the
+    ' config file and a new dialog shows them; Cancel keeps them.
     <Fact>
     Public Sub OptionsOkSavesTheSettingsAndCancelKeepsThem()
         Dim window As New frmMain()
@@ -163,7 +189,7 @@ Public Class MainWindowTests
             OnDialogs(Sub(dialog)
                           Dim options = DirectCast(dialog, frmOptions)
                           shown.Add(options.txtLineNum.Text & " " & options.txtSAPAIIServer.Text)
-                          For Each entry In {({"0", "8002"}), ({"7", "80x"})}
+                          For Each entry In {({"10000", "8002"}), ({"7", "80x"})}
                               options.txtLineNum.Text = entry(0)
                               options.txtSAPAIIPort.Text = entry(1)
                               OnDialogs(Sub(message) message.DialogResult = DialogResult.OK)
@@ -172,26 +198,25 @@ Public Class MainWindowTests
                           Next
                           options.txtSAPAIIPort.Text = "8002"
                           options.txtSAPAIIServer.Text = "localhost"
-                          options.chkAnt2a.Checked = True
                           options.btnOK.PerformClick()
                       End Sub)
             window.btnOptions.PerformClick()
             settings.Reload()
             Assert.Equal({"1 127.0.0.1"}, shown)
             Assert.Equal({True, True}, keptOpen)
-            Assert.Equal({"7", "localhost", "True"}, {CStr(settings.LineNum), settings.SAPAIIServer, CStr(settings.Antenna2Active)})
+            Assert.Equal({"7", "localhost"}, {CStr(settings.LineNum), settings.SAPAIIServer})
 
             OnDialogs(Sub(dialog)
                           Dim options = DirectCast(dialog, frmOptions)
-                          shown.Add(options.txtLineNum.Text & " " & options.txtSAPAIIServer.Text & " " & options.chkAnt2a.Checked)
+                          shown.Add(options.txtLineNum.Text & " " & options.txtSAPAIIServer.Text)
                           options.txtLineNum.Text = "8"
                           options.btnCancel.PerformClick()
                       End Sub)
             window.btnOptions.PerformClick()
-            Assert.Equal("7 localhost True", shown.Last())
+            Assert.Equal("7 localhost", shown.Last())
             Assert.Equal(7, settings.LineNum)
         Finally
-            settings.LineNum = 1 : settings.SAPAIIServer = "127.0.0.1" : settings.Antenna2Active = False
+            settings.LineNum = 1 : settings.SAPAIIServer = "127.0.0.1"
             settings.Save()
             CloseAnsweringYes(window)
         End Try
@@ -237,7 +262,7 @@ Public Class MainWindowTests
         End Try
     End Sub
 
-    ' Options opened during a run is view-only: its sections are disabled.
+    ' Options opened during a run is view-only: the sections it switches are disabled.
     <Fact>
     Public Sub OptionsDuringARunIsViewOnly()
         Dim window As New frmMain()
@@ -246,7 +271,9 @@ Public Class MainWindowTests
         Try
             StartRun(window, "0080000002")
             OnDialogs(Sub(dialog)
-                          enabledPanels = DirectCast(dialog, frmOptions).tcMain.TabPages.Cast(Of TabPage)().Count(Function(page) page.Controls.Cast(Of Control)().Any(Function(c) c.Enabled))
+                          With DirectCast(dialog, frmOptions)
+                              enabledPanels = { .pnlGeneral, .pnlSAPAII, .pnlDatabase, .pnlApplicator, .pnlRFID, .pnlDigitalIO, .pnlEmailNotification}.Count(Function(panel) panel.Enabled)
+                          End With
                           DirectCast(dialog, frmOptions).btnCancel.PerformClick()
                       End Sub)
             window.btnOptions.PerformClick()

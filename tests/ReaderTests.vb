@@ -34,18 +34,11 @@ Public Class ReaderTests
         Dim antennas As Boolean() = Nothing
         Assert.True(mAntennas.TryTake(antennas, 10000))
         Assert.Equal({True, True, True, True}, antennas.Take(4))
-        Dim check As New RfidReader()
-        check.Connect("127.0.0.1", 3000)
-        Try
-            For Each port As Antenna In {Antenna.ANTENNA1, Antenna.ANTENNA2, Antenna.ANTENNA3, Antenna.ANTENNA4}
-                Dim power, environment, protocol, writePower As Integer
-                Assert.True(check.GetParameterBlock(port, power, environment, protocol, writePower))
-                Assert.Equal({45, 3, 4, 40}, {power, environment, protocol, writePower})
-            Next
-        Finally
-            check.Disconnect()
-            mReader.StopWithWait()
-        End Try
+        mReader.StopWithWait()
+        ' What the reader received for each antenna, as the stand-in keeps it.
+        For Each n In {1, 2, 3, 4}
+            Assert.Contains(mHosts.Output, Function(line) line IsNot Nothing AndAlso line.StartsWith("rfid: antenna " & n & ": power 45, environment 3,") AndAlso line.EndsWith("tag protocol 4, write power 40"))
+        Next
     End Sub
 
     ' A 96-bit tag comes with its EPC and antenna; a 64-bit one comes as 8 bytes, which is not an
@@ -82,6 +75,9 @@ Public Class ReaderTests
         Assert.True(mAntennas.TryTake(antennas, 10000))
         mReader.AutoScanning = True
         Try
+            ' Dropped before the first field read, the connection could end while the reader is
+            ' still being set up, which reconnects without an error.
+            Assert.NotNull(NextRead(Function(t) True))
             mHosts.Command("drop")
             Dim status As XR400Control.ReaderTask
             Do

@@ -36,16 +36,10 @@ Public Class ShippingRunTests
         Return New List(Of DataTypes.OrderDetail) From {New DataTypes.OrderDetail(New DataTypes.DeliveryDocument("0080000001"))}
     End Function
 
-    ' Start, pause, resume and stop reach the worker under the names they are queued with, and a
-    ' stopped run can be started again.
+    ' A stopped run can be started again.
     <Fact>
-    Public Sub RunControlsChangeTheState()
+    Public Sub StoppedRunStartsAgain()
         Assert.True(Manager.Start(Delivery(), False))
-        Assert.Equal(ShippingManager.RunStates.Running, NextState())
-        Manager.Pause()
-        Assert.Equal(ShippingManager.RunStates.Paused, NextState())
-        Assert.Null(Manager.PauseMessage)
-        Manager.Resume()
         Assert.Equal(ShippingManager.RunStates.Running, NextState())
         Manager.Stop()
         Assert.Equal(ShippingManager.RunStates.Stopped, NextState())

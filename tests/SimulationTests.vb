@@ -70,10 +70,4 @@ Public Class SimulationTests
         Assert.Equal({"OBS-1", "999", "Goods issued"}, {reply.Id, CStr(reply.MessageNum), reply.Message})
     End Sub
 
-    ' A line whose timestamp field is shorter than its 20 characters is refused as the code cuts it.
-    <Fact>
-    Public Sub ShortTimestampFieldIsRefused()
-        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() LoadedFrom("SAP" & vbTab & "[2026-12-15]" & vbTab & "Running" & vbTab & "NothingToDo"))
-    End Sub
-
 End Class

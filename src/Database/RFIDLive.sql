@@ -1,7 +1,8 @@
 -- RFIDLive: the station's products, label templates, carriers, shipping counts, tag status and
 -- SAP post/reply log (setting DBConnectionString). Statements are separated by GO lines.
 -- Seeded products (GTIN-14, product id; the SAP stand-in's deliveries carry their EAN-13s): 00614141123452 100001, 00614141000012 100002,
--- 00614141000029 100003, 00614141000036 100004. BU partner 0000100001 (ship-to of the deliveries).
+-- 00614141000029 100003, 00614141000036 100004. BU partner 0000100001 (ship-to of the deliveries), and
+-- 0000100002 (delivery 0080000003), whose orders load in a fixed order.
 
 CREATE TABLE Products (GTIN14 VARCHAR(14) NOT NULL PRIMARY KEY, ProductId VARCHAR(18) NOT NULL, Description VARCHAR(40) NOT NULL,
     InvertLabel BIT NOT NULL, MaxPerPallet INT NOT NULL, RFIDEnabled BIT NOT NULL, IsAKit BIT NOT NULL, CasePackQty INT NOT NULL);
@@ -65,6 +66,12 @@ INSERT INTO ShippingLabelTemplates VALUES ('S2S', 'Site-to-store carton label',
 '^XA^LH0,0^CF0N,28,28^FT40,60^FDSITE TO STORE^FS^FT40,110^FD[[Delivery.ShipTo.Name]]^FS^FT40,150^FD[[Delivery.ShipTo.City]], [[Delivery.ShipTo.State]] [[Delivery.ShipTo.Zip]]^FS^FT40,200^FD[[DocNum]] [[DelItem.PO]]^FS^FT40,250^FD[[DelItem.ProductId]] [[DelItem.Description]]^FS^FT100,400^BCN,120,N^FD[[SSCC96.GS1128BarcodeText]]^FS^FT610,450^FD[[CartonNumber]]^FS^XZ');
 INSERT INTO PackingLabelTemplates VALUES ('0000100001',
 '^XA^LL1800^LS0^FT40,100^A0N,30,28^FH\^FDS  [[SOLDTO.NAME]]^FS^FT40,140^A0N,30,28^FH\^FDO  [[SOLDTO.ADDRESS]]^FS^FT40,180^A0N,30,28^FH\^FDL  [[SOLDTO.CITYSTATEZIP]]^FS^FT40,260^A0N,30,28^FH\^FDS  [[SHIPTO.NAME]]^FS^FT40,300^A0N,30,28^FH\^FDH  [[SHIPTO.ADDRESS]]^FS^FT40,340^A0N,30,28^FH\^FDI  [[SHIPTO.CITYSTATEZIP]]^FS^FT40,600^A0N,30,28^FH\^FDP.O. #  [[PONUM]]    ORDER #  [[ORDERNUM]]^FS^FT40,640^A0N,30,28^FH\^FDPickList #  [[PICKLISTNUM]]  Ship Date:  [[SHIPDATE]]^FS^FT40,720^A0N,30,28^FH\^FD[[QUANTITY]]       [[MODELNUM]]             [[DESCRIPTION]]^FS^XZ');
+INSERT INTO Shippers VALUES ('0000100002', 'BAYSIDE BABY');
+INSERT INTO BUPartners VALUES ('0000100002', 1);
+INSERT INTO DeclaredValues VALUES ('0000100002', '100002', 120);
+INSERT INTO DeclaredValues VALUES ('0000100002', '100003', 95);
+INSERT INTO ShippingLabelTemplates SELECT '0000100002', Description, LabelTemplate FROM ShippingLabelTemplates WHERE BUPartner = '0000100001';
+INSERT INTO PackingLabelTemplates SELECT '0000100002', LabelTemplate FROM PackingLabelTemplates WHERE BUPartner = '0000100001';
 INSERT INTO Carriers VALUES ('0000200001', 'TANDATA_UPS.UPS.GND', 'UPS_MAXICODE_LABEL', 1, '4', '15');
 INSERT INTO Carriers VALUES ('0000200002', 'TANDATA_FEDEXFSMS.FEDEX.GND', 'FEDEX_GROUND_LABEL', 1, '4', '15');
 INSERT INTO Countries VALUES ('US', 'UNITED_STATES');
