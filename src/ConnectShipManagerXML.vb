@@ -351,10 +351,15 @@ Public Class ConnectShipManagerXML
                 ErrorList.Add(EmbeddedStringReader.ReadString(1726))
                 Return False
 
+            ElseIf vi.ErrorCode <> 0 Then
+
+                ErrorList.Add(String.Format(EmbeddedStringReader.ReadString(1813), vi.ErrorCode, vi.ErrorMessage, MSN))
+                Return False
+
             ElseIf vi.StatusCode <> 0 Then
 
-                ' Checks run in a fixed order: transaction status, then shipment status, then
-                ' each package. The first nonzero code stops the void.
+                ' Checks run in a fixed order: error code, transaction status, then shipment
+                ' status, then each package. The first nonzero code stops the void.
                 ErrorList.Add(String.Format(EmbeddedStringReader.ReadString(1813), vi.StatusCode, vi.StatusText, MSN))
                 Return False
 
@@ -869,8 +874,8 @@ Public Class ConnectShipManagerXML
             vi.ErrorCode = Integer.Parse(response.InnerXml)
 
             response = responseDoc.SelectSingleNode(EmbeddedStringReader.ReadString(5701))
-            ' Returning here leaves StatusCode, ShipStatus and Packages at their defaults,
-            ' which the caller treats as success.
+            ' Returning here leaves StatusCode, ShipStatus and Packages at their defaults; the
+            ' caller then stops on a nonzero ErrorCode.
             If (response Is Nothing) Then Return vi
             vi.ErrorMessage = response.InnerXml
 

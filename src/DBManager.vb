@@ -4,7 +4,9 @@ Imports Holders
 Public Class DBManager
     Inherits RenleTro.Data.SqlConnectionManager
 
-    Private mSqlConnectionLock As Object = New Object
+    ' The base class's ExecuteNonQuery and ExecuteSingleItemQuery lock the manager itself, so the
+    ' readers here take the same lock.
+    Private mSqlConnectionLock As Object = Me
     Private Shared mInstance As New DBManager
 
     Protected Sub New()
@@ -404,19 +406,21 @@ Public Class DBManager
     Public Function LookupDeclaredValue(ByVal BUPartner As String, ByVal ProductID As String, ByRef DeclaredValue As Integer) As Boolean
         DeclaredValue = 0
         Try
-            Using mSqlCmd As SqlCommand = mSqlConnection.CreateCommand
-                mSqlCmd.CommandText = Locale.Lookup(LocalizedString.sp_LookupDeclaredValue)
-                mSqlCmd.CommandType = CommandType.StoredProcedure
-                Dim mBUPartnerParam As SqlParameter = mSqlCmd.Parameters.AddWithValue(Locale.Lookup(LocalizedString.BUPartner_Param), BUPartner)
-                Dim mProductIDParam As SqlParameter = mSqlCmd.Parameters.AddWithValue(Locale.Lookup(LocalizedString.ProductID_Param), ProductID)
-                Try
-                    DeclaredValue = Convert.ToInt32(mSqlCmd.ExecuteScalar)
-                Catch ex As Exception
-                    AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption29), ex.Message)
-                    DeclaredValue = 0
-                End Try
-                Return True
-            End Using
+            SyncLock (mSqlConnectionLock)
+                Using mSqlCmd As SqlCommand = mSqlConnection.CreateCommand
+                    mSqlCmd.CommandText = Locale.Lookup(LocalizedString.sp_LookupDeclaredValue)
+                    mSqlCmd.CommandType = CommandType.StoredProcedure
+                    Dim mBUPartnerParam As SqlParameter = mSqlCmd.Parameters.AddWithValue(Locale.Lookup(LocalizedString.BUPartner_Param), BUPartner)
+                    Dim mProductIDParam As SqlParameter = mSqlCmd.Parameters.AddWithValue(Locale.Lookup(LocalizedString.ProductID_Param), ProductID)
+                    Try
+                        DeclaredValue = Convert.ToInt32(mSqlCmd.ExecuteScalar)
+                    Catch ex As Exception
+                        AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption29), ex.Message)
+                        DeclaredValue = 0
+                    End Try
+                    Return True
+                End Using
+            End SyncLock
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption29), ex.Message)
         End Try
@@ -569,20 +573,22 @@ Public Class DBManager
 
         Try
             mSQLString = Locale.Lookup(LocalizedString.sql_LookupBupartnerForceLoadInOrder)
-            mSqlCmd = NewCommand(mSQLString, BUPartner)
-            mSqlCmd.CommandText = mSQLString
-            mSqlDr = mSqlCmd.ExecuteReader
-            Try
-                If (mSqlDr.Read) Then
-                    ForceLoadInOrder = CBool(mSqlDr(Locale.Lookup(LocalizedString.Dat_ForceLoadInOrder)))
-                    Return True
-                End If
-                Return False
-            Catch ex As Exception
-                AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption14), ex.Message)
-            Finally
-                mSqlDr.Close()
-            End Try
+            SyncLock (mSqlConnectionLock)
+                mSqlCmd = NewCommand(mSQLString, BUPartner)
+                mSqlCmd.CommandText = mSQLString
+                mSqlDr = mSqlCmd.ExecuteReader
+                Try
+                    If (mSqlDr.Read) Then
+                        ForceLoadInOrder = CBool(mSqlDr(Locale.Lookup(LocalizedString.Dat_ForceLoadInOrder)))
+                        Return True
+                    End If
+                    Return False
+                Catch ex As Exception
+                    AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption14), ex.Message)
+                Finally
+                    mSqlDr.Close()
+                End Try
+            End SyncLock
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption14), ex.Message)
         End Try

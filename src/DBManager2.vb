@@ -30,27 +30,29 @@ Public Class DBManager2
         Try
 
             Dim strSql As String = SqlText.Get(SqlTexts.LookUpBatch)
-            Dim cmd As SqlCommand = NewCommand(strSql, BatchId)
-            cmd.CommandText = strSql
-            Dim reader As SqlDataReader = cmd.ExecuteReader
-            Try
-                Do While reader.Read
-                    DocNumList.Add(CustomConvert.ToString(reader(SqlColumnNames.DocNum)))
-                Loop
+            SyncLock LockObj
+                Dim cmd As SqlCommand = NewCommand(strSql, BatchId)
+                cmd.CommandText = strSql
+                Dim reader As SqlDataReader = cmd.ExecuteReader
+                Try
+                    Do While reader.Read
+                        DocNumList.Add(CustomConvert.ToString(reader(SqlColumnNames.DocNum)))
+                    Loop
 
-                Return DocNumList.Count > 0
+                    Return DocNumList.Count > 0
 
-            Catch ex As Exception
-                TraceLog.WriteError(String.Format("DBManager2.LookupBatch: {0}", ex))
-                Throw
-            Finally
-                reader.Close()
-            End Try
+                Catch ex As Exception
+                    TraceLog.WriteError(String.Format("DBManager2.LookupBatch: {0}", ex))
+                    Throw
+                Finally
+                    reader.Close()
+                End Try
+            End SyncLock
 
         Catch ex As Exception
             TraceLog.WriteError(String.Format("DBManager2.LookupBatch: {0}", ex))
         End Try
-        Return True
+        Return False
     End Function
 
     Public Function LookupThirdPartyBillingInfo(ByVal CustId As String, ByVal DistChannel As String, ByVal Division As String, ByVal CarrierCode As String, ByRef ThirdPartyBillingAcct As String, ByRef ThirdPartyBillingAddress As DataTypes.AddressInfo) As Boolean

@@ -253,9 +253,9 @@ Public Class DIOControl
 
         SyncLock m_Lock
             If State Then
-                m_OutNew = CType(m_OutNew And Not BitMask, Byte)
-            Else
                 m_OutNew = CType(m_OutNew Or BitMask, Byte)
+            Else
+                m_OutNew = CType(m_OutNew And Not BitMask, Byte)
             End If
         End SyncLock
     End Sub
@@ -360,6 +360,8 @@ Public Class DIOControl
             m_CancelFlag = COP_False
         Catch ex As Exception
             AppStartup.WriteLogEntry("" & ex.Message, New Object() {})
+            m_Running = COP_False
+            m_CancelFlag = COP_False
         End Try
     End Sub
 #End Region
@@ -446,17 +448,21 @@ Public Class DIOControl
         ' Load the requested value into the data block returned on the last call
         Call SET_FindFirstOutputInData(m_AllIOData, NewOutput)
 
-        ' Write the modified data block back into the I/O base - replacing 
-        ' what was returned from our last call
-        Dim ModuleIOData() As HEISlotIOData = m_Device.WriteIO(m_AllIOData)
+        Try
+            ' Write the modified data block back into the I/O base - replacing 
+            ' what was returned from our last call
+            Dim ModuleIOData() As HEISlotIOData = m_Device.WriteIO(m_AllIOData)
 
-        ' Force a read of all AtoD's in all modules
-        If GET_LookForInputAndOutput(m_Device.ReadIO(), InputValue, OutputValue) Then
-            ' Success is judged by the read-back taken after the write.
-            Return COP_True
-        Else
+            ' Force a read of all AtoD's in all modules
+            If GET_LookForInputAndOutput(m_Device.ReadIO(), InputValue, OutputValue) Then
+                ' Success is judged by the read-back taken after the write.
+                Return COP_True
+            Else
+                Return COP_False
+            End If
+        Catch ex As Exception
             Return COP_False
-        End If
+        End Try
     End Function
 
     ''' <summary>

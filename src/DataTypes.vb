@@ -1678,13 +1678,13 @@ Public Module DataTypes
         End Property
 
         ''' <summary>
-        ''' Gets whether or not the current pallet can still hold more cartons.
+        ''' Gets whether the current pallet holds its maximum number of cartons.
         ''' </summary>
         ''' <value></value>
         ''' <remarks></remarks>
         Public ReadOnly Property PalletIsFull As Boolean
             Get
-                Return CBool(Me.PalletCount < Me.Product.MaxPerPallet)
+                Return CBool(Me.PalletCount >= Me.Product.MaxPerPallet)
             End Get
         End Property
 

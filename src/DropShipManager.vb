@@ -77,9 +77,9 @@ Public Class DropShipManager
         AppStartup.WriteLogEntry("ConnectShipManager.Test returned {0} (False Is Good)", IIf(testResult, "True", "False"))
         m_ShippingCodeDb = DBManager.GetInstance()
         m_ShippingDb = DBManager2.GetInstance()
-        _initialized = True
+        _initialized = Initialize
         AppStartup.WriteLogEntry("BatchMode set to False")
-        Return True
+        Return Initialize
     End Function
 
 
@@ -136,7 +136,7 @@ Public Class DropShipManager
         End If
 
         Dim labelDir As String = LabelFolder
-        Dim startdate As String = Date.Now.ToString("yyyy-MM-dd")
+        Dim startdate As String = Date.Now.ToString("yyyy-MM-dd") & "_" & Order.DocNum
         If Now.TimeOfDay < New TimeSpan(14, 0, 0) Then
             startdate = Order.DocNum
         End If

@@ -105,9 +105,9 @@ Public Class HEIDevice
         If Not Socket Is Nothing Then Close()
         SyncLock (SocketLockObj)
             Try
-                ' Binds local port PORT on all interfaces. If the port is already held, the
-                ' bind throws, the exception is swallowed, and Connect returns False.
-                Socket = New UdpClient(New IPEndPoint(IPAddress.Any, PORT))
+                ' Binds a free local port on all interfaces, so several devices can be connected
+                ' at once; the device answers the port a request came from.
+                Socket = New UdpClient(New IPEndPoint(IPAddress.Any, 0))
                 Initialize()
             Catch ex As Exception
             End Try

@@ -16,10 +16,10 @@ Public Class HEIDeviceVersion
   End Sub
 
   ''' <summary>
-  ''' Fewer than three bytes from StartIndex leave the version at 0.0.00000 instead of reading.
+  ''' Fewer than four bytes from StartIndex leave the version at 0.0.00000 instead of reading.
   ''' </summary>
   Public Sub SetFromByteArray(ByVal ByteArray() As Byte, Optional ByVal StartIndex As Integer = 0)
-    If ByteArray.Length - StartIndex > 2 Then
+    If ByteArray.Length - StartIndex > 3 Then
       Major = ByteArray(StartIndex)
       Minor = ByteArray(StartIndex + 1)
       Build = BitConverter.ToUInt16(ByteArray, StartIndex + 2)

@@ -61,7 +61,7 @@ Public Class HEISlotIOData
 
   Friend Function ToBytes() As Byte()
     Dim ndx As Integer
-    Dim tmp(8 + IOData.Length - 1) As Byte
+    Dim tmp(9 + IOData.Length - 1) As Byte
 
     ndx = 0
     tmp(ndx) = CByte(HeiProtocol.HEIConfigBlockType.SlotModuleIOData)
@@ -79,10 +79,18 @@ Public Class HEISlotIOData
     tmp(ndx) = IODataFormat
     ndx += 1
 
-    ' IOData longer than 255 bytes makes CByte throw OverflowException.
-    tmp(ndx) = CByte(IOData.Length)
-    ndx += 1
+    ' From 255 bytes up the length is the marker 255 followed by a 16-bit length, as
+    ' ParseIOData reads it.
+    If IOData.Length < 255 Then
+      tmp(ndx) = CByte(IOData.Length)
+      ndx += 1
+    Else
+      tmp(ndx) = 255
+      Array.Copy(BitConverter.GetBytes(CUShort(IOData.Length)), 0, tmp, ndx + 1, 2)
+      ndx += 3
+    End If
     Array.Copy(IOData, 0, tmp, ndx, IOData.Length)
+    ReDim Preserve tmp(ndx + IOData.Length - 1)
 
     Return tmp
   End Function

@@ -147,8 +147,8 @@ Public Class HeiProtocol
     Public Shared Function FindDevices() As List(Of HEIDevice)
 
         Dim retList As New List(Of HEIDevice)
+        Dim c As UdpClient = Nothing
         Try
-            Dim c As UdpClient
             ' The local socket is bound to PORT, and broadcast replies are received on it. If the
             ' port is already in use, the constructor throws and an empty list is returned.
             c = New UdpClient(New IPEndPoint(IPAddress.Any, PORT))
@@ -171,9 +171,9 @@ Public Class HeiProtocol
                         Case DataBuff.Length = &H26
                             If DataBuff(&H2) = CommandCode.Response And DataBuff(&H6) = DataFormatCode.Config Then
                                 Dim SerNo(&H2) As Byte
-                                ' The serial number is the three bytes at &H24 to &H26. The
+                                ' The serial number is the last three bytes, &H23 to &H25. The
                                 ' address below is the four bytes at &H10 to &H13.
-                                Array.Copy(DataBuff, &H24, SerNo, 0, SerNo.Length)
+                                Array.Copy(DataBuff, &H23, SerNo, 0, SerNo.Length)
                                 Dim addrs(&H3) As Byte
                                 Array.Copy(DataBuff, &H10, addrs, 0, addrs.Length)
                                 Dim dev As New HEIDevice(IPAddress.Parse(BytesToString(addrs)))
@@ -191,6 +191,7 @@ Public Class HeiProtocol
             ' Any exception throws away devices already found rather than returning a partial
             ' list.
             retList.Clear()
+            If c IsNot Nothing Then c.Close()
         End Try
 
         Return retList

@@ -87,7 +87,7 @@ Public Class MultiItemPackListLabel
             ' Nothing PO, PODate or CPO throws, and the Catch returns Nothing.
             Dim sOrderInfo As String = String.Format(sFormat, _
                                                      Pkg.DelItem.PO.PadRight(15, " "c).Substring(0, 15), _
-                                                     Date.Now.ToString("mmmmmm").PadRight(15, " "c), _
+                                                     Date.Now.ToString("MM/dd/yyyy").PadRight(15, " "c), _
                                                      Pkg.DelItem.PODate.PadRight(15, " "c).Substring(0, 15), _
                                                      Pkg.DelItem.CPO.PadRight(15, " "c).Substring(0, 15))
 
@@ -104,7 +104,7 @@ Public Class MultiItemPackListLabel
 
             For i As Integer = 1 To TotalDetailLines
                 Dim pdi As DataTypes.DeliveryItem = Pkg.DelDoc.Items(i - 1)
-                sDetailLine = String.Format(sFormat, (i * LineHeight).ToString().PadLeft(6, " "c), _
+                sDetailLine = String.Format(sFormat, i.ToString().PadLeft(6, " "c), _
                                             HTMLEncodePrintCChars(pdi.ProductId.PadRight(18, " "c).Substring(0, 18)), _
                                             HTMLEncodePrintCChars(pdi.Description.PadRight(27, " "c).Substring(0, 27)), _
                                             pdi.ExpQty.ToString())
@@ -146,16 +146,16 @@ Public Class MultiItemPackListLabel
     'Build a byte array for a page x of a multiple page packing label including the standard Packing List Label
     Public Shared Function BuildPackingLabelPageX(ByVal pageNum As Integer, ByVal Pkg As DataTypes.PackageDetail) As Byte()
         Try
-            ' Orders with fewer than 50 line items get no extra page, and the caller receives
-            ' Nothing.
-            If (Pkg.Order.LineItems.Count < 50) Then
+            ' Orders with 45 line items or fewer fit on page 1 and get no extra page, and the caller
+            ' receives Nothing.
+            If (Pkg.Order.LineItems.Count <= 45) Then
                 Return Nothing 'This method is for second page when packing list is multiple pages
             End If
 
             Dim sFormat As String = "{0} {1} {2} {3}"
             Dim sOrderInfo As String = String.Format(sFormat, _
                                                      Pkg.DelItem.PO.PadRight(15, " "c).Substring(0, 15), _
-                                                     Date.Now.ToString("mmmmmm").PadRight(15, " "c), _
+                                                     Date.Now.ToString("MM/dd/yyyy").PadRight(15, " "c), _
                                                      Pkg.DelItem.PODate.PadRight(15, " "c).Substring(0, 15), _
                                                      Pkg.DelItem.CPO.PadRight(15, " "c).Substring(0, 15))
 
@@ -163,20 +163,20 @@ Public Class MultiItemPackListLabel
             Dim FirstLineEteBarLineNum = 234 + 300
             Dim LineHeight = 18
             Dim DetailsLines As String = ""
-            ' Later pages read Order.LineItems, not DelDoc.Items as page 1 does. Page 2 starts at
-            ' item 101, page 3 at item 151.
-            Dim StartLine = 50 + 50 * (pageNum - 1) + 1
+            ' Later pages read Order.LineItems, not DelDoc.Items as page 1 does. Page 1 holds 45
+            ' items, so page 2 starts at item 46, page 3 at item 96.
+            Dim StartLine = 45 + 50 * (pageNum - 2) + 1
 
-            ' Example: 120 line items on page 2 gives 120 - 100 = 20 lines, read from StartLine
-            ' 101. A count of zero or less prints the page with no item lines.
-            Dim TotalDetailLines = Pkg.Order.LineItems.Count - (50 + (50 * (pageNum - 1)))
+            ' Example: 120 line items on page 2 gives 120 - 45 = 75, cut to 50 lines, read from
+            ' StartLine 46. A count of zero or less prints the page with no item lines.
+            Dim TotalDetailLines = Pkg.Order.LineItems.Count - (45 + (50 * (pageNum - 2)))
             If TotalDetailLines > 50 Then
                 TotalDetailLines = 50 'There are a maxmimum of 50 lines for all other pages...
             End If
 
             For i As Integer = 0 To TotalDetailLines - 1
                 Dim pdi As DataTypes.LineItemDetail = Pkg.Order.LineItems(i + StartLine - 1)
-                sDetailLine = String.Format(sFormat, ((StartLine + i) * LineHeight).ToString().PadLeft(6, " "c), _
+                sDetailLine = String.Format(sFormat, (StartLine + i).ToString().PadLeft(6, " "c), _
                                             HTMLEncodePrintCChars(pdi.ProductId.PadRight(18, " "c).Substring(0, 18)), _
                                             HTMLEncodePrintCChars(pdi.Description.PadRight(27, " "c).Substring(0, 27)), _
                                             pdi.ExpQty.ToString())
@@ -267,9 +267,11 @@ Public Class MultiItemPackListLabel
                 Loop While ix <> -1
             Next
             m_PackingLabelTemplate = Template
+            Return True
         Catch ex As Exception
-            Stop
+            ErrMsg = ex.Message
         End Try
+        Return False
     End Function
     ''' <summary>
     ''' Field text with the printer's control characters (ZPL's ^ and ~) written as HTML

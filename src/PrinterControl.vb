@@ -261,6 +261,8 @@ Public Class PrinterControl
             _IsRunning = False
             StopFlag = False
         Catch ex As Exception
+            _IsRunning = False
+            StopFlag = False
             Core.ErrorHandler.LogExceptionToErrorLog(ex)
             Core.MessageHandler.ShowExclamation(Core.LanguageResources.PrinterThreadCrash, ex)
         End Try
@@ -344,7 +346,7 @@ Public Class PrinterControl
     End Function
 
     Private Sub _SendCancel()
-        If Not IsConnected Then Exit Sub
+        If Not CommPort.IsOpen Then Exit Sub
         SendLabelFormat("~JA")
     End Sub
 

@@ -20,7 +20,7 @@ Public Class RFIDTag
   Private lastReadTime As DateTime = DateTime.Now
 
   Private antCell As Antenna
-  Private antE As String
+  Private antE As String = ""
 
   Private protSGTIN60 As Boolean
   Private protSGTIN64 As Boolean
@@ -32,7 +32,7 @@ Public Class RFIDTag
   Private C1crc As Int32
 
   Public Sub New()
-    antE = Nothing
+    antE = ""
   End Sub
 
   Public Sub New(ByVal tagID As Byte(), ByVal protocol As RFIDProtocol, ByVal Ant As Antenna)
@@ -41,7 +41,7 @@ Public Class RFIDTag
     antCell = Ant
 
     ' Sets the flag for the antenna that made the first read and seeds the description with that
-    ' antenna's text. Any other Antenna value leaves the description Nothing.
+    ' antenna's text. Any other Antenna value leaves the description empty.
     Select Case antCell
       Case Antenna.Antenna1
         protSGTIN60 = True

@@ -157,13 +157,15 @@ Partial Public Class RfidReader
     End Sub
 
 
+    Private parser As New FrameParser()
+
     ''' <summary>
     ''' Turns raw bytes into packets: skips bytes until the frame header, then fills the header
     ''' fields, then payload bytes until the length byte is reached.
     ''' </summary>
     Private Sub ParseFrames(ByVal dataBuffer() As Byte, ByVal bytesReceived As Integer)
-        ' Parser state starts fresh for each received block.
-        Dim parser As New FrameParser()
+        ' Parser state carries over from the block before, so a frame split across two blocks is
+        ' put together; it starts fresh with each connection.
 
         For i As Integer = EmbeddedDataReader.ReadInt32(20116) To bytesReceived - EmbeddedDataReader.ReadInt32(20120) Step EmbeddedDataReader.ReadInt32(20148)
             Dim value As Byte = dataBuffer(i)

@@ -149,6 +149,7 @@ Partial Public Class RfidReader
     ''' </summary>
     Private Sub OpenSocket()
         Dim stateobject As New ReceiveContext
+        parser = New FrameParser()
         Try
             _connection = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             ' These timeouts cover only the blocking Send and Receive calls, not the asynchronous
@@ -164,6 +165,7 @@ Partial Public Class RfidReader
             If ex.ErrorCode = 10035 Then
                 _lastError = 20436
             End If
+            _connection.Close()
         Catch ex As Exception
             _connection.Close()
         End Try

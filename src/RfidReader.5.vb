@@ -30,10 +30,9 @@ Partial Public Class RfidReader
 #Region "Get XR400 Parameter Block"
 #Region "Defaults"
     ''' <summary>
-    ''' Used as the WaitOne timeout. Zero makes the wait test the event without blocking, so only a
-    ''' reply already signalled is seen.
+    ''' Used as the WaitOne timeout, in milliseconds, the same as the I/O commands'.
     ''' </summary>
-    Private Const GetParameterBlockDfltDivideTime As Integer = 0
+    Private Const GetParameterBlockDfltDivideTime As Integer = 2000
 #End Region
 
 #Region "Enumerations"
@@ -256,8 +255,10 @@ Partial Public Class RfidReader
         lCommandBlock(coOutputPinsIdx) = OutputPins
         lCommandBlock(coOutputPinLevelsIdx) = OutputPinLevels
 
-        ' Only the event is reset here, and _outgoingQueue is not cleared before the send.
+        ' The event and queue are cleared before sending, so a late reply to an earlier command
+        ' cannot be taken as this one's.
         _replyReceived.Reset()
+        _outgoingQueue.Clear()
 
         'Poll the Reader for Status
         _isConnected = cTrue

@@ -54,6 +54,7 @@ Partial Public Class RfidReader
                 For Each [in] As Packet In _collectedReplies
                     If (([in].Quality >> 7) And &H1%) = &H1% Then
                         _lastError = [in].Payload(0)
+                        _isReadingField = False
                         Return False
                     ElseIf ([in].Quality And &H3F%) = 33% Then
                         numTagsRead = [in].Payload(3)

@@ -86,18 +86,20 @@ Public Class SAPPingControl
                     OnStatusChanged(mCurrentStatus)
                 End If
             End While
-            ' These flags are cleared only here, so a Start issued while the loop is still winding
-            ' down is ignored.
+            ' These flags are cleared only when the loop ends, so a Start issued while the loop is
+            ' still winding down is ignored.
             mIsRunning = False
             mStopRequested = False
         Catch ex As Exception
             AppStartup.WriteLogEntry("Error occured while pinging SAP" & ex.Message)
+            mIsRunning = False
+            mStopRequested = False
         End Try
     End Sub
     Private Function GetSAPClientId() As Integer
-        If (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWSTG.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "saptest.nex.corp.pvt") Then
+        If (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWSTG.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPTEST.NEX.CORP.PVT") Then
             Return 110
-        ElseIf (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWDEV.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "sapdev.nex.corp.pvt") Then
+        ElseIf (SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPNWDEV.NEX.CORP.PVT" OrElse SettingsModule.Settings.SAPAIIServer.ToUpper() = "SAPDEV.NEX.CORP.PVT") Then
             Return 100
         Else
             Return 000

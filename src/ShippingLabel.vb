@@ -252,11 +252,11 @@ Public Class ShippingLabel
                                  "[[Delivery.Carrier.Name]]", _
                                  "[[Delivery.Type]]", _
                                  "[[DelItem.Id]]", "[[DelItem.ProductId]]", "[[DelItem.Description]]", _
-                                 "[[Delivery.LoadNumber]]", "[[DelItem.Dept]]", "[[DelItem.CPO]]", _
+                                 "[[DelItem.LoadNumber]]", "[[DelItem.Dept]]", "[[DelItem.CPO]]", _
                                  "[[DelItem.SKU]]", "[[DelItem.PO]]", "[[DelItem.PODate]]", _
                                  "[[DelItem.EAN]]", "[[DelItem.GTIN14]]", "[[DelItem.UPC]]", _
                                  "[[CartonNumber]]", "[[QuantityPerCarton]]", "[[BillOfLading]]", _
-                                 "[[GTIN14Default]]", "[[SSCC96Default]]", _
+                                 "[[GTIN14Default]]", "[[SSCC96.GS1128BarcodeText]]", _
                                  "[[YUE2Line]]", "[[YUE3Line]]"}
 
         ' A template that already contains ".1.2." or ".1.3." cannot be told apart from an escaped
@@ -266,8 +266,7 @@ Public Class ShippingLabel
 
         ' Escape quotes:
         Template = Template.Replace("""", _2line_quote_replacement)
-        ' Quotes are escaped before the loop runs, so the only " and ' left afterwards are those
-        ' the loop inserts around each index.
+        ' Quotes are escaped before the loop runs, which inserts each index as a {n} format item.
         Template = Template.Replace("'", _3line_quote_replacement)
 
         Dim i, j As Integer
@@ -275,9 +274,9 @@ Public Class ShippingLabel
 
         For i = 0 To Ident.Length - 1
 
-            p = "[[" & Ident(i) & "]]"                                      ' [[ident]]
-            ' Example: index 8 gives "8'.
-            s = """" & i & "'"
+            p = Ident(i)                                                    ' [[ident]]
+            ' Example: index 8 gives {8}.
+            s = "{" & i & "}"
 
             Do
                 ' The match ignores case under the current culture.

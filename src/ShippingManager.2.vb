@@ -178,6 +178,10 @@ Partial Public Class ShippingManager
             Select Case EventToProcess.EventType
               Case ShipEventTypes.SkipLineItem
                 ProcessLineItems()
+              Case ShipEventTypes.EnableAutoScan
+                _autoScanActive = True
+              Case ShipEventTypes.DisableAutoScan
+                _autoScanActive = False
               Case ShipEventTypes.ResumeShipping
                 ChangeState(RunStates.Running)
                 ' Only one reply buffered while paused is handled per resume; the rest stay

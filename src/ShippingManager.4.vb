@@ -29,15 +29,16 @@ Partial Public Class ShippingManager
             Exit Sub
         End If
 
-        ' The slot is cleared before the ID check, so each reply uses up the waiting package once.
-        ' A mismatched ID is only logged and the reply is still applied to that package. A second
-        ' reply finds the slot empty and stops at the earlier check.
-        _currentRun.SlotTwoPackage = Nothing
-
         'see that this matches with the sap reply info
+        ' A mismatched ID is logged and the reply dropped; the package keeps waiting for its own.
         If Not gipd.ObsId = si.Id Then
             LogAlert(My.Resources.LogRes_SMStateText, My.Resources.LogRes_WarnSAPReplyIDMismatchSN)
+            Exit Sub
         End If
+
+        ' The slot is cleared once the IDs match, so each reply uses up the waiting package once.
+        ' A second reply finds the slot empty and stops at the earlier check.
+        _currentRun.SlotTwoPackage = Nothing
 
         'package found.
         gipd.SetSAPReplyMsgNum(si.MessageNum)

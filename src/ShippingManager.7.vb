@@ -242,6 +242,9 @@ Partial Public Class ShippingManager
             If (Me.SecondaryPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.SecondaryPackage.SGTIN96Value)) Then
                 Return Me.SecondaryPackage
             End If
+            If (Me.SlotTwoPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.SlotTwoPackage.SGTIN96Value)) Then
+                Return Me.SlotTwoPackage
+            End If
             If (Me.QuaternaryPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.QuaternaryPackage.SGTIN96Value)) Then
                 Return Me.QuaternaryPackage
             End If

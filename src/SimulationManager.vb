@@ -149,41 +149,45 @@ Public Class SimulationManager
     If sr Is Nothing Then Exit Sub
 
     mEventList.Clear()
-    While Not sr.EndOfStream
-      Dim tokens As String()
-      Dim ln As String = sr.ReadLine()
-      tokens = ln.Split(New Char() {CChar(vbTab)})
-      If String.Equals(tokens(0), My.Resources.SIM_EVENT_SAP) Then
-        ' Skips the opening bracket and takes the 20 timestamp characters; a shorter field throws.
-        Dim ts As String = tokens(1).Substring(1, 20)
-        Dim rs As String = tokens(2).Trim()
-        Dim evTypeStr As String = tokens(3).Trim()
-        Dim evDataStr As String
-        If tokens.Length > 4 Then
-          ' Extra tab-separated fields are rejoined with carriage returns. Lines whose first field
-          ' matches neither marker are ignored.
-          Dim joined As String = String.Join(vbCr, tokens, 4, tokens.Length - 4)
-          evDataStr = joined.Trim(New Char() {""""c, "'"c})
-        Else
-          evDataStr = Nothing
+    ' The file is closed even when a malformed line throws.
+    Try
+      While Not sr.EndOfStream
+        Dim tokens As String()
+        Dim ln As String = sr.ReadLine()
+        tokens = ln.Split(New Char() {CChar(vbTab)})
+        If String.Equals(tokens(0), My.Resources.SIM_EVENT_SAP) Then
+          ' Skips the opening bracket and takes the 20 timestamp characters; a shorter field throws.
+          Dim ts As String = tokens(1).Substring(1, 20)
+          Dim rs As String = tokens(2).Trim()
+          Dim evTypeStr As String = tokens(3).Trim()
+          Dim evDataStr As String
+          If tokens.Length > 4 Then
+            ' Extra tab-separated fields are rejoined with carriage returns. Lines whose first field
+            ' matches neither marker are ignored.
+            Dim joined As String = String.Join(vbCr, tokens, 4, tokens.Length - 4)
+            evDataStr = joined.Trim(New Char() {""""c, "'"c})
+          Else
+            evDataStr = Nothing
+          End If
+          Dim evInfo As SimEventInfo = CreateSimEvent(ts, rs, evTypeStr, evDataStr)
+          mEventList.Add(evInfo)
+        ElseIf String.Equals(tokens(0), My.Resources.SIM_EVENT_USR) Then
+          Dim ts As String = tokens(1).Substring(1, 20)
+          Dim rs As String = tokens(2).Trim()
+          Dim evTypeStr As String = tokens(3).Trim()
+          Dim evDataStr As String
+          If tokens.Length > 4 Then
+            evDataStr = String.Join(vbCr, tokens, 4, tokens.Length - 4)
+          Else
+            evDataStr = Nothing
+          End If
+          Dim evInfo As SimEventInfo = CreateSimEvent(ts, rs, evTypeStr, evDataStr)
+          mEventList.Add(evInfo)
         End If
-        Dim evInfo As SimEventInfo = CreateSimEvent(ts, rs, evTypeStr, evDataStr)
-        mEventList.Add(evInfo)
-      ElseIf String.Equals(tokens(0), My.Resources.SIM_EVENT_USR) Then
-        Dim ts As String = tokens(1).Substring(1, 20)
-        Dim rs As String = tokens(2).Trim()
-        Dim evTypeStr As String = tokens(3).Trim()
-        Dim evDataStr As String
-        If tokens.Length > 4 Then
-          evDataStr = String.Join(vbCr, tokens, 4, tokens.Length - 4)
-        Else
-          evDataStr = Nothing
-        End If
-        Dim evInfo As SimEventInfo = CreateSimEvent(ts, rs, evTypeStr, evDataStr)
-        mEventList.Add(evInfo)
-      End If
-    End While
-    sr.Close()
+      End While
+    Finally
+      sr.Close()
+    End Try
   End Sub
 
   ''' <summary>

@@ -234,7 +234,9 @@ Public Class XR400Control
 
     Sub StartTask(ByVal Task As ThreadTask)
         If mTaskQueue Is Nothing Then Exit Sub
-        mTaskQueue.Enqueue(Task)
+        SyncLock mTaskQueue
+            mTaskQueue.Enqueue(Task)
+        End SyncLock
     End Sub
     Public Sub SetOutput(ByVal OutputMask As Byte, ByVal OutputLevel As Byte)
         Dim T As New ThreadTask(ReaderTask.SetOutput)
@@ -268,7 +270,9 @@ Public Class XR400Control
                     ' logic below queues Idle or ReadFullField so that one-shot tasks do not
                     ' repeat.
                     If mTaskQueue.Count > 0 Then
-                        mCurrentTask = mTaskQueue.Dequeue
+                        SyncLock mTaskQueue
+                            mCurrentTask = mTaskQueue.Dequeue
+                        End SyncLock
                         RaiseEvent StatusChange(Me, mCurrentTask.Task)
                     End If
                     Select Case mCurrentTask.Task
@@ -296,12 +300,16 @@ Public Class XR400Control
                         ' changes any reference to it still waiting in the queue.
                         If mCurrentTask.Task <> ReaderTask.ReadFullField Then
                             mDefaultTask.Task = ReaderTask.ReadFullField
-                            mTaskQueue.Enqueue(mDefaultTask)
+                            SyncLock mTaskQueue
+                                mTaskQueue.Enqueue(mDefaultTask)
+                            End SyncLock
                         End If
                     Else
                         If mCurrentTask.Task <> ReaderTask.Idle Then
                             mDefaultTask.Task = ReaderTask.Idle
-                            mTaskQueue.Enqueue(mDefaultTask)
+                            SyncLock mTaskQueue
+                                mTaskQueue.Enqueue(mDefaultTask)
+                            End SyncLock
                         End If
                     End If
                 End If
@@ -485,6 +493,7 @@ Public Class XR400Control
         rawResp = Nothing
         lWReq.Method = "POST"
         lWReq.Timeout = 5000
+        lWReq.Credentials = New Net.NetworkCredential(UserName, Password)
         Try
             response = CType(lWReq.GetResponse(), Net.HttpWebResponse)
             Using reader As New IO.StreamReader(response.GetResponseStream())

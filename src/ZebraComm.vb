@@ -116,7 +116,9 @@ Public Class ZebraComm
 		End If
 		Try
 			' Clears stale lines so an earlier unsolicited line is not taken as this reply.
-			queue.Clear()
+			SyncLock queue
+				queue.Clear()
+			End SyncLock
 			SendData("~HI" & Chr(13))
 			hostId = GetReply(2000)
 		Catch ex As Exception
@@ -132,7 +134,9 @@ Public Class ZebraComm
 			Throw New Exception("Port is not open.")
 		End If
 		Try
-			queue.Clear()
+			SyncLock queue
+				queue.Clear()
+			End SyncLock
 			SendData("~HS" & Chr(13))
 			hostStatus = GetReply(2000)
 			' Each later line is read only if the one before it arrived. A missing line joins as
@@ -159,7 +163,9 @@ Public Class ZebraComm
 			Throw New Exception("Port is not open.")
 		End If
 		Try
-			queue.Clear()
+			SyncLock queue
+				queue.Clear()
+			End SyncLock
 			SendData("~HQES" & Chr(13))
 			configuration = GetReply(2000)
 		Catch ex As Exception
@@ -202,7 +208,9 @@ Public Class ZebraComm
 		Loop
 		HardcopyPollTimer.Dispose()
 
-		Return queue.Dequeue
+		SyncLock queue
+			Return queue.Dequeue
+		End SyncLock
 	End Function
 
 	' called when the HardcopyPollTimer expires
@@ -284,10 +292,12 @@ Public Class ZebraComm
 	End Sub
 	Private Sub EnqueueReply(ByVal strLine As String)
 		' Caps pending replies at 1000 by dropping the oldest one.
-		If (queue.Count >= 1000) Then
-			Dim discard As String = queue.Dequeue
-		End If
-		queue.Enqueue(strLine)
+		SyncLock queue
+			If (queue.Count >= 1000) Then
+				Dim discard As String = queue.Dequeue
+			End If
+			queue.Enqueue(strLine)
+		End SyncLock
 	End Sub
 	Private Sub PQJobCompleteReceived(ByVal completeStatusString As String)
 		' Shorter status text is logged, and the receive history is written to a file.

@@ -156,7 +156,7 @@ Partial Public Class frmMain
                 End If
                 ' Reached when the first batch is Nothing or empty.
                 _currentImageIndex = 0
-                _canGoForward = _currentBatchIndex = _labelBatches.Count - 1
+                _canGoForward = _currentBatchIndex <> _labelBatches.Count - 1
                 RefreshView()
                 Return
             End If

@@ -33,7 +33,7 @@ Partial Public Class frmMain
                     ' When the new batch holds too few images to show one, the forward flag
                     ' depends only on whether this is the last batch. There is no image-level
                     ' check here.
-                    _canGoForward = (_currentBatchIndex = _labelBatches.Count - EmbeddedDataReader.ReadInt32(6808))
+                    _canGoForward = (_currentBatchIndex <> _labelBatches.Count - EmbeddedDataReader.ReadInt32(6808))
                 End If
 
             Else

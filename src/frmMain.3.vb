@@ -132,7 +132,7 @@ Partial Public Class frmMain
             ' differ in length.
             If selectedIndex >= 0 And selectedIndex < orderList.Count Then
                 If orderList(selectedIndex).ShippingLabelTemplate Is Nothing Then
-                    BuildLabelBatches(orderList(_currentIndex))
+                    BuildLabelBatches(orderList(selectedIndex))
                     pnlLabelViewer.Show()
                 Else
                     pnlLabelViewer.Hide()

@@ -113,7 +113,7 @@ Partial Class frmMain
         lblTotalOrderExpQty.Text = Nothing
         lblTotalOrderCurrentQty.Text = Nothing
         lvwLineItems.Items.Clear()
-        lblTotalOrderExpQty.Text = Nothing
+        lblTotalLineItemCurrentQty.Text = Nothing
         lblTotalLineItemExpQty.Text = Nothing
         Holders.InstanceHolder133.c6f78ea2e9481a70c65f0900b86da1614(Me)
     End Sub

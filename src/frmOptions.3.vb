@@ -58,19 +58,25 @@ Partial Public Class frmOptions
 
     ''' <summary>
     ''' The Refresh paints the neutral gray before the Ping, because the Ping blocks the UI thread
-    ''' until it returns. Both "no network" and "no reply" show as red.
+    ''' until it returns. "No network", "no reply" and an address that cannot be pinged all show as
+    ''' red.
     ''' </summary>
     Private Sub ValidateRfidIp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRFIDPing.Click
         txtRFIDIPAdrs.BackColor = Color.White
         txtRFIDIPAdrs.ForeColor = Color.Gray
         txtRFIDIPAdrs.Refresh()
-        If My.Computer.Network.IsAvailable AndAlso My.Computer.Network.Ping(txtRFIDIPAdrs.Text) Then
-            txtRFIDIPAdrs.BackColor = Color.Green
-            txtRFIDIPAdrs.ForeColor = Color.White
-        Else
+        Try
+            If My.Computer.Network.IsAvailable AndAlso My.Computer.Network.Ping(txtRFIDIPAdrs.Text) Then
+                txtRFIDIPAdrs.BackColor = Color.Green
+                txtRFIDIPAdrs.ForeColor = Color.White
+            Else
+                txtRFIDIPAdrs.BackColor = Color.Red
+                txtRFIDIPAdrs.ForeColor = Color.White
+            End If
+        Catch ex As Exception
             txtRFIDIPAdrs.BackColor = Color.Red
             txtRFIDIPAdrs.ForeColor = Color.White
-        End If
+        End Try
     End Sub
 
     ''' <summary>

@@ -84,6 +84,10 @@ Partial Public Class frmOptions
         SettingsModule.Settings.Antenna2Combined = chkAnt2c.Checked
         SettingsModule.Settings.Antenna3Combined = chkAnt3c.Checked
         SettingsModule.Settings.Antenna4Combined = chkAnt4c.Checked
+        SettingsModule.Settings.Antenna1Active = chkAnt1a.Checked
+        SettingsModule.Settings.Antenna2Active = chkAnt2a.Checked
+        SettingsModule.Settings.Antenna3Active = chkAnt3a.Checked
+        SettingsModule.Settings.Antenna4Active = chkAnt4a.Checked
 
         SettingsModule.Settings.PLCIP = txtDIOIPAdrs.Text
 

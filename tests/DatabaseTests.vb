@@ -58,7 +58,7 @@ Public Class DatabaseTests
     End Sub
 
     ' A batch id expands to its deliveries; the same lookup against a catalogue without the batch
-    ' table reaches the Catch, is logged and returns True with no deliveries instead of throwing.
+    ' table reaches the Catch, is logged and returns False with no deliveries instead of throwing.
     <Fact>
     Public Sub BatchIdExpandsToItsDeliveriesAndAMissingTableIsLogged()
         Dim shipping = DBManager2.GetInstance()
@@ -72,7 +72,7 @@ Public Class DatabaseTests
         shipping.OpenDatabase(RFIDLive, 30)
         Dim logFile = Path.Combine(AppStartup.gLogFolder, String.Format("Log_{0:yyyyMMdd}.txt", Date.Now))
         Dim before = If(File.Exists(logFile), File.ReadAllLines(logFile).Length, 0)
-        Assert.True(shipping.LookupDeliveryBatch("BATCH01", docNums))
+        Assert.False(shipping.LookupDeliveryBatch("BATCH01", docNums))
         Assert.Empty(docNums)
         Assert.Contains(File.ReadAllLines(logFile).Skip(before), Function(l) l.Contains("DBManager2.LookupBatch") AndAlso l.Contains("no such table"))
         shipping.CloseDatabase()

@@ -49,6 +49,10 @@ Public Class DigitalIOTests
         mDio.SetIPAddress("127.0.0.2")
         Assert.Equal("connected True", NextEvent("connected"))
         Assert.True(mDio.IsConnected)
+        ' A second device connects while the first stays connected.
+        Dim second As New HEIDevice(Net.IPAddress.Parse("127.0.0.2"))
+        Assert.True(second.Connect())
+        second.Close()
     End Sub
 
     <Fact>
@@ -65,9 +69,23 @@ Public Class DigitalIOTests
         Assert.Equal("outputs 5 5", NextEvent("outputs"))
         Assert.Contains(mHosts.Output, Function(line) line = "dio: outputs 00000101")
         Assert.True(mDio.OutputState(2))
+        mDio.SetOutputState(1, True)
+        Assert.Equal("outputs 2 7", NextEvent("outputs"))
+        mDio.SetOutputState(0, False)
+        Assert.Equal("outputs 1 6", NextEvent("outputs"))
 
         mHosts.Command("input 1 off")
         Assert.Equal("inputs 2 0", NextEvent("inputs"))
+    End Sub
+
+    ' Slot blocks written by BuildIOData parse back whole, a 255-byte block in the long form.
+    <Fact>
+    Public Sub IODataParsesBackAsBuilt()
+        Dim first As New HEISlotIOData With {.SlotNum = 0, .IODataFormat = HeiProtocol.VarDataCode.BitOut, .IOData = {1, 2, 3}}
+        Dim second As New HEISlotIOData With {.SlotNum = 1, .IODataFormat = HeiProtocol.VarDataCode.BitOut, .IOData = Enumerable.Repeat(CByte(9), 255).ToArray()}
+        Dim slots = HeiProtocol.ParseIOData(HeiProtocol.BuildIOData({first, second}, False))
+        Assert.Equal({CByte(1), CByte(2), CByte(3)}, slots(0).IOData)
+        Assert.Equal(second.IOData, slots(1).IOData)
     End Sub
 
 End Class

@@ -177,14 +177,15 @@ Public Class MainWindowTests
     End Sub
 
     ' Options from the main window shows the saved settings; a line number of 10000 or an SAP
-    ' port that is not a number keeps it open; OK saves the line number and SAP server to the
-    ' config file and a new dialog shows them; Cancel keeps them.
+    ' port that is not a number keeps it open; OK saves the line number, SAP server and an
+    ' antenna's active flag to the config file and a new dialog shows them; Cancel keeps them.
     <Fact>
     Public Sub OptionsOkSavesTheSettingsAndCancelKeepsThem()
         Dim window As New frmMain()
         window.Show()
         Dim settings = Global.Holders.SettingsModule.Settings
         Dim shown As New List(Of String), keptOpen As New List(Of Boolean)
+        Dim active2 = settings.Antenna2Active
         Try
             OnDialogs(Sub(dialog)
                           Dim options = DirectCast(dialog, frmOptions)
@@ -198,6 +199,7 @@ Public Class MainWindowTests
                           Next
                           options.txtSAPAIIPort.Text = "8002"
                           options.txtSAPAIIServer.Text = "localhost"
+                          options.chkAnt2a.Checked = Not active2
                           options.btnOK.PerformClick()
                       End Sub)
             window.btnOptions.PerformClick()
@@ -205,6 +207,7 @@ Public Class MainWindowTests
             Assert.Equal({"1 127.0.0.1"}, shown)
             Assert.Equal({True, True}, keptOpen)
             Assert.Equal({"7", "localhost"}, {CStr(settings.LineNum), settings.SAPAIIServer})
+            Assert.Equal(Not active2, settings.Antenna2Active)
 
             OnDialogs(Sub(dialog)
                           Dim options = DirectCast(dialog, frmOptions)
@@ -216,21 +219,21 @@ Public Class MainWindowTests
             Assert.Equal("7 localhost", shown.Last())
             Assert.Equal(7, settings.LineNum)
         Finally
-            settings.LineNum = 1 : settings.SAPAIIServer = "127.0.0.1"
+            settings.LineNum = 1 : settings.SAPAIIServer = "127.0.0.1" : settings.Antenna2Active = active2
             settings.Save()
             CloseAnsweringYes(window)
         End Try
     End Sub
 
     ' In Options: the database test succeeds on the stand-in's catalogue and fails on a wrong one;
-    ' the printer test on the stand-in's port reports the printer; an input switched on the I/O
-    ' stand-in shows on its tab.
+    ' the printer test on the stand-in's port reports the printer; the reader ping of a mistyped
+    ' address shows red; an input switched on the I/O stand-in shows on its tab.
     <Fact>
     Public Sub OptionsTestsTheDatabasePrinterAndInputs()
         Dim window As New frmMain()
         window.Show()
         Dim captions As New List(Of String)
-        Dim printer As String = Nothing, exitInput As Boolean
+        Dim printer As String = Nothing, exitInput As Boolean, pingColor As Drawing.Color
         Try
             Assert.True(PumpUntil(Function() window.tsslPrinterStatus.ForeColor = Drawing.Color.Black AndAlso window.tsslDigitalIOStatus.ForeColor = Drawing.Color.Black, 20))
             OnDialogs(Sub(dialog)
@@ -247,6 +250,10 @@ Public Class MainWindowTests
                           options.tcMain.SelectedTab = options.tpApplicator
                           options.btnAppTestSerialPort.PerformClick()
                           printer = options.lblTopAppSerialTestResultData.Text
+                          options.tcMain.SelectedTab = options.tpRFID
+                          options.txtRFIDIPAdrs.Text = "999.1.1.1"
+                          options.btnRFIDPing.PerformClick()
+                          pingColor = options.txtRFIDIPAdrs.BackColor
                           options.tcMain.SelectedTab = options.tpDigitalIO
                           mHosts.Command("input 12 on")
                           exitInput = PumpUntil(Function() options.lblProductExit.Text = "1", 10)
@@ -255,6 +262,7 @@ Public Class MainWindowTests
             window.btnOptions.PerformClick()
             Assert.Equal({"Database Connection", "Error."}, captions)
             Assert.StartsWith("ZT230-200dpi,V72.19.15Z", printer)
+            Assert.Equal(Drawing.Color.Red, pingColor)
             Assert.True(exitInput)
         Finally
             mHosts.Command("input 12 off")

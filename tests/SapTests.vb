@@ -115,11 +115,13 @@ Public Class SapPingTests
         mHosts = hosts
     End Sub
 
+    ' A subscriber that throws ends the ping loop; Start then starts a new one.
     <Fact>
     Public Sub PingStatusFollowsTheServer()
         Dim ping = SAPPingControl.GetInstance()
         Dim changes As New Concurrent.BlockingCollection(Of Boolean)
         Dim handler As SAPPingControl.StatusChangedDelegate = Sub(s) changes.Add(s)
+        Dim throwing As SAPPingControl.StatusChangedDelegate = Sub(s) Throw New InvalidOperationException("subscriber")
         AddHandler ping.StatusChanged, handler
         ' A loop that an earlier test (the main window's close) stopped ends only after its
         ' two-minute sleep, and Start is ignored until then.
@@ -128,14 +130,19 @@ Public Class SapPingTests
         ping.Start()
         Try
             Assert.True(SpinWait.SpinUntil(Function() ping.Status, 150000))
+            AddHandler ping.StatusChanged, throwing
             mHosts.Dispose()
             Dim status As Boolean
             Do
                 Assert.True(changes.TryTake(status, 150000))
             Loop While status
+            Assert.True(SpinWait.SpinUntil(Function() Not CBool(running.GetValue(ping)), 5000))
+            ping.Start()
+            Assert.True(CBool(running.GetValue(ping)))
         Finally
             ping.Stop()
             RemoveHandler ping.StatusChanged, handler
+            RemoveHandler ping.StatusChanged, throwing
         End Try
     End Sub
 
