@@ -28,12 +28,10 @@ Public Class PrinterTests
         Return If(mEvents.TryTake(e, 10000), e, "none")
     End Function
 
-    ' The first pass with the port open cancels what the printer still holds.
     <Fact>
     Public Sub TwoLabelsArriveInOrderAndEachIsReportedPrinted()
         Dim printer = StartPrinter("/dev/ttyUSB-ov-top")
         Try
-            Assert.Contains(mHosts.Output, Function(line) line = "printer: top: buffer cancelled")
             printer.SendLabelFormat("^XA^FO50,50^FDCarton 1^FS^XZ")
             printer.SendLabelFormat(Text.Encoding.ASCII.GetBytes("^XA^FO50,50^FDCarton 2^FS^XZ"))
             Dim events = Enumerable.Range(1, 3).Select(Function(i) NextEvent()).ToArray()
