@@ -87,20 +87,18 @@ Partial Public Class ShippingManager
                     ' Always append the Packing List onto the shipping label.
                     label = label & CRLF & Text.Encoding.ASCII.GetString(pack.GetPackingLabelFormat())
 
-                    ' With more than one line item, the printers, the cached strings and the
-                    ' archived label each get different page builds. Change the page numbers as a
-                    ' set.
-                    If (pack.Order.LineItems.Count > 1) Then
-                        Me._primaryPrinter.SendLabelFormat(MultiItemPackListLabel.BuildPackingLabelShippingSidePageX(2))
-                        Me._lastOrderRef = Me._lastOrderRef & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(4, pack))
+                    ' Page 1 holds 45 line items; with more, each further page of 50 goes to the
+                    ' printers, the cached strings and the archived label.
+                    If (pack.Order.LineItems.Count > 45) Then
+                        For pageNum As Integer = 2 To 1 + CInt(Math.Ceiling((pack.Order.LineItems.Count - 45) / 50))
+                            Me._primaryPrinter.SendLabelFormat(MultiItemPackListLabel.BuildPackingLabelShippingSidePageX(pageNum))
+                            Me._lastOrderRef = Me._lastOrderRef & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(pageNum, pack))
 
-                        label = label & CRLF & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(5, pack))
+                            label = label & CRLF & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(pageNum, pack))
 
-                        Me._auxiliaryPrinter.SendLabelFormat(MultiItemPackListLabel.BuildPackingLabelPageX(6, pack))
-                        Me._auxiliaryLabel = Me._auxiliaryLabel & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(6, pack))
-
-                        label = label & CRLF & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(8, pack))
-
+                            Me._auxiliaryPrinter.SendLabelFormat(MultiItemPackListLabel.BuildPackingLabelPageX(pageNum, pack))
+                            Me._auxiliaryLabel = Me._auxiliaryLabel & Text.Encoding.ASCII.GetString(MultiItemPackListLabel.BuildPackingLabelPageX(pageNum, pack))
+                        Next
                     End If
 
                     Me.SetStatusMessage("")
