@@ -30,7 +30,7 @@ Public Class DBManager
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
                     While (mSqlDr.Read)
-                        mThisProduct = _PLI(mSqlDr)
+                        mThisProduct = ReadProductInfo(mSqlDr)
                         If (mThisProduct Is Nothing) Then
                             Exit While
                         End If
@@ -88,7 +88,7 @@ Public Class DBManager
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
                     If (mSqlDr.Read) Then
-                        mReturnProduct = _PLI(mSqlDr)
+                        mReturnProduct = ReadProductInfo(mSqlDr)
                     End If
                 Catch ex As Exception
                     AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption3) & ex.Message)
@@ -237,7 +237,7 @@ Public Class DBManager
     Public Sub UpdateShippingStatus(ByVal LineNum As Integer, ByVal Count As Integer)
         Dim mRowsAffected As Boolean = False
         Dim mSqlUpdateCmd As SqlCommand
-        Dim mSQLString As SqlCommand
+        Dim mSqlCmd As SqlCommand
         Try
             mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.SetLastShippedPkgNum), LineNum, Count, DateTime.Now.ToString)
             mRowsAffected = (ExecuteNonQuery(mSqlUpdateCmd) = 1)
@@ -246,8 +246,8 @@ Public Class DBManager
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = NewCommand(Locale.Lookup(LocalizedString.InsertLastShippedPkgNum), LineNum, Count, DateTime.Now.ToString)
-                Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
+                mSqlCmd = NewCommand(Locale.Lookup(LocalizedString.InsertLastShippedPkgNum), LineNum, Count, DateTime.Now.ToString)
+                ExecuteNonQuery(mSqlCmd)
             Catch ex As Exception
                 AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption11) & ex.Message)
             End Try
@@ -255,7 +255,7 @@ Public Class DBManager
     End Sub
 
     Public Sub LogTagActivity(ByVal SGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96, ByVal SensorId As String, ByVal ReaderId As String, ByVal ObsId As String)
-        Dim mSQLString As SqlCommand
+        Dim mSqlCmd As SqlCommand
         Dim mStatusString As String
         Try
             If Not (ObsId Is Nothing) Then
@@ -264,9 +264,9 @@ Public Class DBManager
                 mStatusString = Locale.Lookup(LocalizedString.LogTagActivityStatusStringNotSent)
             End If
 
-            mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogTagActivitySQLCmd), _
+            mSqlCmd = NewCommand(Locale.Lookup(LocalizedString.LogTagActivitySQLCmd), _
                                        SGTIN96Value.GetEncodingString, SGTIN96Value.GTINValue.ToString, SensorId, ReaderId, mStatusString, DateTime.Now.ToString)
-            Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
+            ExecuteNonQuery(mSqlCmd)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption12) & ex.Message)
         End Try
@@ -275,7 +275,7 @@ Public Class DBManager
     Public Sub UpdateTagStatus(ByVal SGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96, ByVal ReaderId As String)
         Dim mRowsAffected As Boolean = False
         Dim mSqlUpdateCmd As SqlCommand
-        Dim mSQLString As SqlCommand
+        Dim mSqlCmd As SqlCommand
         Try
             mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.UpdateTagStatusSQLCmd), _
                                           SGTIN96Value.GetEncodingString, ReaderId, DateTime.Now.ToString)
@@ -285,9 +285,9 @@ Public Class DBManager
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = NewCommand(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmd), _
+                mSqlCmd = NewCommand(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmd), _
                                            SGTIN96Value.GetEncodingString, SGTIN96Value.GTINValue.ToString, ReaderId, DateTime.Now.ToString)
-                Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
+                ExecuteNonQuery(mSqlCmd)
             Catch ex As Exception
                 AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption13) & ex.Message)
             End Try
@@ -297,7 +297,7 @@ Public Class DBManager
     Public Sub UpdateTagStatus(ByVal SGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96, ByVal ReaderId As String, ByVal PalletId As String)
         Dim mRowsAffected As Boolean = False
         Dim mSqlUpdateCmd As SqlCommand
-        Dim mSQLString As SqlCommand
+        Dim mSqlCmd As SqlCommand
         Try
             mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.UpdateTagStatusSQLCmdWithPallet), _
                                           SGTIN96Value.GetEncodingString, ReaderId, PalletId, DateTime.Now.ToString)
@@ -307,9 +307,9 @@ Public Class DBManager
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = NewCommand(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmdWithPallet), _
+                mSqlCmd = NewCommand(Locale.Lookup(LocalizedString.InsertTagStatusSQLCmdWithPallet), _
                                            SGTIN96Value.GetEncodingString, SGTIN96Value.GTINValue.ToString, ReaderId, PalletId, DateTime.Now.ToString)
-                Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
+                ExecuteNonQuery(mSqlCmd)
             Catch ex As Exception
                 AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption13) & ex.Message)
             End Try
@@ -319,9 +319,9 @@ Public Class DBManager
 
     Public Sub UpdatePalletTagId(ByVal PalletId As String, ByVal PalletSGTIN96Value As RenleTro.RFID.EPCglobal.SGTIN96)
         Try
-            Dim mSQLString As SqlCommand = NewCommand(Locale.Lookup(LocalizedString.UpdatePalletTagIdSQLCmd), _
+            Dim mSqlCmd As SqlCommand = NewCommand(Locale.Lookup(LocalizedString.UpdatePalletTagIdSQLCmd), _
                                        PalletId, PalletSGTIN96Value.GetEncodingString)
-            Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
+            ExecuteNonQuery(mSqlCmd)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption13) & ex.Message)
         End Try
@@ -366,12 +366,12 @@ Public Class DBManager
 
     Public Sub LogSAPPost(ByVal PostInfo As SAPAIIControl.SAPPostInfo)
         Dim mStatusString As String = Locale.Lookup(LocalizedString.LogTagActivityStatusStringNotSent)
-        Dim mSQLString As SqlCommand
+        Dim mSqlCmd As SqlCommand
         Try
-            mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogSAPPostSQLCmd), _
+            mSqlCmd = NewCommand(Locale.Lookup(LocalizedString.LogSAPPostSQLCmd), _
                                        PostInfo.SensorId, PostInfo.ReaderId, PostInfo.ObsId, PostInfo.TimeStamp, mStatusString, PostInfo.StatusCode)
 
-            ExecuteNonQuery(mSQLString)
+            ExecuteNonQuery(mSqlCmd)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption40) & ex.Message)
         End Try
@@ -381,7 +381,7 @@ Public Class DBManager
         Dim mRowsAffected As Boolean = False
         mStatusString = Locale.Lookup(LocalizedString.LogTagActivityStatusStringNotSent)
         Dim mSqlUpdateCmd As SqlCommand
-        Dim mSQLString As SqlCommand
+        Dim mSqlCmd As SqlCommand
         Try
             mSqlUpdateCmd = NewCommand(Locale.Lookup(LocalizedString.LogSAPReplyUpdateSQLCmd), _
                                        ReplyInfo.SensorId, ReplyInfo.ReaderId, ReplyInfo.Id, ReplyInfo.TimeStamp, mStatusString, ReplyInfo.MessageNum, ReplyInfo.ExtCmd)
@@ -391,9 +391,9 @@ Public Class DBManager
         End Try
         If Not (mRowsAffected) Then
             Try
-                mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogSAPReplySQLCmd), _
+                mSqlCmd = NewCommand(Locale.Lookup(LocalizedString.LogSAPReplySQLCmd), _
                                            ReplyInfo.SensorId, ReplyInfo.ReaderId, ReplyInfo.Id, ReplyInfo.TimeStamp, mStatusString, ReplyInfo.MessageNum, ReplyInfo.ExtCmd)
-                Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
+                ExecuteNonQuery(mSqlCmd)
             Catch ex As Exception
                 AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption41) & ex.Message)
             End Try
@@ -697,19 +697,19 @@ Public Class DBManager
                                   ByVal BUPartner As String, _
                                   ByVal PkgNum As Integer, _
                                   ByVal MSN As String, ByVal TrackingNum As String)
-        Dim mSQLString As SqlCommand
+        Dim mSqlCmd As SqlCommand
         Try
-            mSQLString = NewCommand(Locale.Lookup(LocalizedString.LogShippingResults), _
+            mSqlCmd = NewCommand(Locale.Lookup(LocalizedString.LogShippingResults), _
                             Timestamp.ToString, _
                             DocNum, BUPartner, PkgNum, MSN, TrackingNum)
-            Dim mExecuteResult As Integer = ExecuteNonQuery(mSQLString)
+            ExecuteNonQuery(mSqlCmd)
         Catch ex As Exception
             AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.SQL_Error_Caption3) & ex.Message)
         End Try
     End Sub
 
 #Region "Private Functions"
-    Private Function _PLI(ByVal ArgSQLDR As SqlDataReader) As DataTypes.ProductInfo
+    Private Function ReadProductInfo(ByVal ArgSQLDR As SqlDataReader) As DataTypes.ProductInfo
         Dim mProduct As New DataTypes.ProductInfo
         Try
             mProduct.GTIN14 = CStr(ArgSQLDR(Locale.Lookup(LocalizedString.Dat_GTIN14))).Trim

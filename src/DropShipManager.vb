@@ -141,7 +141,7 @@ Public Class DropShipManager
             startdate = Order.DocNum
         End If
         ' CreateDirectory also creates any missing parent folders of the label folder.
-        If Not IO.Directory.Exists(labelDir) Then Dim di As IO.DirectoryInfo = IO.Directory.CreateDirectory(labelDir)
+        If Not IO.Directory.Exists(labelDir) Then IO.Directory.CreateDirectory(labelDir)
         Dim pckgcounter As Integer = 1
         For Each line As DataTypes.LineItemDetail In Order.LineItems
             For Each pckg As DataTypes.PackageDetail In line.Packages

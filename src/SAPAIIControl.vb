@@ -147,9 +147,9 @@ Public Class SAPAIIControl
       Dim SSCCList As New List(Of String)
       Dim TrkNumList As New List(Of String)
 
-      TagList.Add(DirectCast(SGTIN96Value, EPCAbstract).GetHexString)
+      TagList.Add(SGTIN96Value.GetHexString)
       If SSCC96Value IsNot Nothing Then
-         SSCCList.Add(DirectCast(SSCC96Value, EPCAbstract).GetHexString())
+         SSCCList.Add(SSCC96Value.GetHexString())
       Else
          SSCCList.Add("")
       End If

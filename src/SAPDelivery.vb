@@ -393,7 +393,7 @@ Public Class SAPDelivery
             Dim Type As System.Type = Obj.GetType()
             Dim X1 As New System.Xml.Serialization.XmlSerializer(Type)
             Dim Writer As System.IO.TextWriter = New System.IO.StreamWriter(FileName)
-            X1.Serialize(Writer, CType(Obj, Object))
+            X1.Serialize(Writer, Obj)
             'Flush and Close the writer
             Writer.Close()
 
@@ -637,8 +637,7 @@ Public Class SAPDelivery
         ''' Only Id is compared, so items with equal ids may end up in either order.
         ''' </summary>
         Public Function Compare(ByVal x As DeliveryItem, ByVal y As DeliveryItem) As Integer Implements System.Collections.Generic.IComparer(Of DeliveryItem).Compare
-            Dim X1 As Integer = StringCompare(x.Id, y.Id)
-            Return X1
+            Return StringCompare(x.Id, y.Id)
         End Function
     End Class
 

@@ -1,5 +1,3 @@
-Imports System.Text
-
 Namespace Progistics.Constants
 
     ''' <summary>
@@ -28,14 +26,9 @@ Namespace Progistics.Constants
     End Module
 
     ''' <summary>The XML client's switches.</summary>
-    Public NotInheritable Class g_NAS
-        Public Const KEEP_ALBRT_ALWAYS_ENABLED As Integer = 1
+    Public NotInheritable Class XmlClientSwitches
+        Public Const KEEP_ALIVE_ALWAYS_ENABLED As Integer = 1
         Public Const AUTO_DETECT_RESPONSE_ENCODING_TRUE As Integer = 1
-    End Class
-
-    ''' <summary>The text encoding of requests to the XML processor.</summary>
-    Public NotInheritable Class CTEC
-        Public Shared ReadOnly UnicodeEncoding As Encoding = Encoding.Unicode
     End Class
 
 End Namespace

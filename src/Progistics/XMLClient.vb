@@ -105,8 +105,8 @@ Public Class XmlClient
 
       'Get the request data. This is done now, because we need to see how many bytes it is prior to specifying it in the HttpWebRequest object
 
-      Assert(g_NAS.KEEP_ALBRT_ALWAYS_ENABLED <> 0)
-      bytaReqData = CTEC.UnicodeEncoding.GetBytes(ReqText)
+      Assert(XmlClientSwitches.KEEP_ALIVE_ALWAYS_ENABLED <> 0)
+      bytaReqData = System.Text.Encoding.Unicode.GetBytes(ReqText)
 
       'Create the XML processor URI and initialize the object
 
@@ -162,7 +162,7 @@ Public Class XmlClient
       'check that the web response was a valid object, then get a stream to read the response from
       If Not (objHttpWebResp Is Nothing) Then
         strmResp = objHttpWebResp.GetResponseStream
-        strmRdr = New StreamReader(strmResp, g_NAS.AUTO_DETECT_RESPONSE_ENCODING_TRUE <> 0)
+        strmRdr = New StreamReader(strmResp, XmlClientSwitches.AUTO_DETECT_RESPONSE_ENCODING_TRUE <> 0)
         RespText = strmRdr.ReadToEnd()
         strmRdr.Close()
         strmResp.Close()

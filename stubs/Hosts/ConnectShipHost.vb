@@ -22,7 +22,7 @@ Public Class ConnectShipHost
             context.Request.InputStream.CopyTo(stream)
             body = stream.ToArray()
         End Using
-        ' Requests are sent in UTF-16 (Progistics.Constants.CTEC).
+        ' Requests are sent in UTF-16 (Progistics.XmlClient).
         Dim request As String = Encoding.Unicode.GetString(body).TrimStart(ChrW(&HFEFF))
         Program.Log("connectship", String.Format("transaction ({0} bytes): {1}", body.Length, request))
         Dim name As String = "Empty"
