@@ -599,7 +599,7 @@ Public Class DIOControl
             End If
             If Not m_Device.IsConnected Then
                 ' Connect's result is not needed because IsConnected is checked below.
-                Dim Dummy As Boolean = m_Device.Connect()
+                m_Device.Connect()
             End If
             Return m_Device.IsConnected
         End SyncLock
