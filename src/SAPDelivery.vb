@@ -1,5 +1,4 @@
 Imports Holders
-Imports DataTypes
 Imports Outbound_Verify.AII_GetDeliveryRFIDNew4
 
 Public Class SAPDelivery
@@ -246,10 +245,9 @@ Public Class SAPDelivery
 
         DelDoc = New DeliveryDocument(DocNum)
         If ErrorList Is Nothing Then ErrorList = New List(Of String)
-        Dim I, J As Integer
+        Dim I As Integer
 
         Dim DocItm As DeliveryItem
-        Dim DocItem As _ain_uiDocItemStr
 
         Try
             ' If the same group appears more than once, the last address wins. Groups not listed

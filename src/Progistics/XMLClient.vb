@@ -4,9 +4,7 @@ Option Explicit On
 Imports System.IO
 Imports System.Net
 Imports Outbound_Verify.Progistics
-Imports Outbound_Verify.Progistics.XML_Requests
 Imports Outbound_Verify.Progistics.Constants
-Imports Outbound_Verify.Progistics.XML_Responses
 Imports RenleTro.Logger
 Imports RenleTro.Logger.AppLogger
 
