@@ -1589,7 +1589,7 @@ Public Module DataTypes
             mPalletCount = 0
             ' There is no pallet ID until ResetForNewPallet is first called.
             mPalletId = Nothing
-            _BaseSerialValue()
+            SetBaseSerialNumber()
         End Sub
 
         ''' <summary>
@@ -1616,7 +1616,7 @@ Public Module DataTypes
             mProductionCount = ProductionCount
             mPalletId = PalletId
             mPalletCount = PalletCount
-            _BaseSerialValue()
+            SetBaseSerialNumber()
         End Sub
 
 #End Region
@@ -1734,10 +1734,10 @@ Public Module DataTypes
         ''' Must run after mRunDate is set. Both constructors and ResetForNewRunDate call it last,
         ''' so the base always matches the current run date.
         ''' </summary>
-        Private Sub _BaseSerialValue()
-            mBaseSerialNumber = CULng(Me.mLineNum) * CType(1000000000, ULong) + _
-                                CULng(Me.mRunDate.Year Mod 100) * CType(10000000, ULong) + _
-                                CULng(Me.mRunDate.DayOfYear) * CType(10000, ULong)
+        Private Sub SetBaseSerialNumber()
+            mBaseSerialNumber = CULng(Me.mLineNum) * 1000000000UL + _
+                                CULng(Me.mRunDate.Year Mod 100) * 10000000UL + _
+                                CULng(Me.mRunDate.DayOfYear) * 10000UL
         End Sub
 
 #End Region
@@ -1795,7 +1795,7 @@ Public Module DataTypes
             Me.mProductLabelCount = 0
             Me.mProductionCount = 0
             ' The base serial depends on the run date, so it is rebuilt after the date changes.
-            _BaseSerialValue()
+            SetBaseSerialNumber()
         End Sub
 
         Public Overrides Function Equals(ByVal obj As Object) As Boolean

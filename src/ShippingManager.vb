@@ -1,6 +1,5 @@
 Imports RenleTro.Utility
 Imports System.Threading
-Imports RenleTro.ZTransmit
 Imports System.Drawing
 Imports Holders
 

@@ -1,10 +1,6 @@
 #Const INCLUDE_LogMessage = True
 Imports NA.UtilityManager
-Imports NA.CommunicationManager
 Imports Outbound_Verify.SAPAIIControl
-Imports NA.CommunicationManager.RS232Control
-Imports NA.CommunicationManager.SerialPortManager
-Imports OutboundVerification
 Imports Holders
 
 Partial Public Class ShippingManager

@@ -1,4 +1,3 @@
-Imports Outbound_Verify.CustomExceptions.CloseReadException
 Imports System.Net.Sockets
 Imports System.Collections.Generic
 Imports System.Text
