@@ -1,5 +1,4 @@
 Option Strict On
-Imports NorthernApex.General
 Imports RenleTro.RFID.EPCglobal
 
 ''' <summary>

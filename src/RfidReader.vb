@@ -61,7 +61,7 @@ Partial Public Class RfidReader
     ''' Shared, so every RfidReader instance sees the same channel table, and a change made
     ''' through one reader shows in all others.
     ''' </summary>
-    Private Shared _channelTable() As Integer
+    Private Shared _crcTable() As Integer
     Private _inputLevelHandler As InputLevelChangeDelegate
 
 #End Region

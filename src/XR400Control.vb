@@ -12,10 +12,10 @@ Public Class XR400Control
     Private mAntennaConfiguration As RfidReader.AntennaConfiguration
     Private WithEvents mXR400 As RfidReader = New RfidReader
     Private mCurrentTask As ThreadTask = New ThreadTask
-    Private mIsRunning As Boolean = CBool(0)
-    Private mIsConnected As Boolean = CBool(0)
-    Private mAutoScanning As Boolean = CBool(0)
-    Private mStopping As Boolean = CBool(0)
+    Private mIsRunning As Boolean = False
+    Private mIsConnected As Boolean = False
+    Private mAutoScanning As Boolean = False
+    Private mStopping As Boolean = False
     Private mThread As Threading.Thread
     Private mEnablingThread As Threading.ManualResetEvent
     Private mPauseThread As Threading.ManualResetEvent
@@ -191,9 +191,9 @@ Public Class XR400Control
     End Sub
     Sub New()
         mTaskQueue = New Queue(Of ThreadTask)
-        mTaskFlag = New Threading.ManualResetEvent(CBool(0))
-        mEnablingThread = New Threading.ManualResetEvent(CBool(0))
-        mPauseThread = New Threading.ManualResetEvent(CBool(0))
+        mTaskFlag = New Threading.ManualResetEvent(False)
+        mEnablingThread = New Threading.ManualResetEvent(False)
+        mPauseThread = New Threading.ManualResetEvent(False)
     End Sub
 
     Sub Start(ByVal StartTask As ThreadTask)
@@ -204,7 +204,7 @@ Public Class XR400Control
         mThread = New Threading.Thread(AddressOf Me.tsk_run)
         mThread.Name = "Verify - " & mName
         mThread.Start()
-        mIsRunning = CBool(1)
+        mIsRunning = True
     End Sub
     Sub Start()
         ' Initializing has no Case in tsk_run; dequeuing it only raises StatusChange, since
@@ -217,7 +217,7 @@ Public Class XR400Control
     ''' </summary>
     Sub [Stop]()
         If Not mIsRunning Then Exit Sub
-        mStopping = CBool(1)
+        mStopping = True
         mEnablingThread.Set()
     End Sub
     ''' <summary>
@@ -226,7 +226,7 @@ Public Class XR400Control
     ''' </summary>
     Sub StopWithWait()
         If Not mIsRunning Then Exit Sub
-        mStopping = CBool(1)
+        mStopping = True
         mEnablingThread.Set()
         mThread.Join()
         mXR400.Disconnect()
@@ -259,10 +259,10 @@ Public Class XR400Control
                 Else
                     ' The 250 ms wait paces the loop when idle. A set flag means InputsToMonitor
                     ' changed, so input notification is sent again before the queue is looked at.
-                    If mTaskFlag.WaitOne(250, CBool(0)) Then
+                    If mTaskFlag.WaitOne(250, False) Then
                         tsk_setinputnotify()
                         mTaskFlag.Reset()
-                    ElseIf mPauseThread.WaitOne(0, CBool(0)) Then
+                    ElseIf mPauseThread.WaitOne(0, False) Then
                         tsk_read()
                     End If
                     ' Only one task is taken per pass. When the queue is empty, mCurrentTask keeps
@@ -291,7 +291,7 @@ Public Class XR400Control
                         Case ReaderTask.Idle
                             ' Idle ends the loop only once Stop has signalled; otherwise the pass
                             ' finishes and the loop waits again.
-                            If mEnablingThread.WaitOne(0, CBool(0)) Then Exit Do
+                            If mEnablingThread.WaitOne(0, False) Then Exit Do
                         Case ReaderTask.AutoScanning
 
                     End Select
@@ -315,7 +315,7 @@ Public Class XR400Control
                 End If
 
                 'Check for stop
-                If mEnablingThread.WaitOne(0, CBool(0)) Then Exit Do
+                If mEnablingThread.WaitOne(0, False) Then Exit Do
             Loop
             'Shutting Down
             mXR400.setOutput(CByte(0), CByte(0))
@@ -325,9 +325,9 @@ Public Class XR400Control
 
         ' These resets run after both normal exit and an exception, and Stopped is always the last
         ' status raised.
-        mIsConnected = CBool(0)
-        mIsRunning = CBool(0)
-        mStopping = CBool(0)
+        mIsConnected = False
+        mIsRunning = False
+        mStopping = False
         mXR400.Disconnect()
         RaiseEvent StatusChange(Me, ReaderTask.Stopped)
     End Sub
@@ -336,7 +336,7 @@ Public Class XR400Control
     ''' otherwise tsk_run calls this again on its next pass.
     ''' </summary>
     Private Sub tsk_initialize()
-        Dim lRB As Boolean = CBool(1)
+        Dim lRB As Boolean = True
         ' ant(3) declares four elements, indexes 0 to 3, one per antenna.
         Dim ant(3) As Boolean
         Dim comb(3) As Boolean
@@ -382,7 +382,7 @@ Public Class XR400Control
         End If
         If lRB Then
             RaiseEvent ReaderStatusChange(Me, ant, comb)
-            If mXR400.setOutput(CByte(0), CByte(0)) Then mIsConnected = CBool(1)
+            If mXR400.setOutput(CByte(0), CByte(0)) Then mIsConnected = True
         Else
             If mXR400.LastStatusCode >= RfidReader.StatusCodes.Initialization Then
             End If
@@ -399,11 +399,11 @@ Public Class XR400Control
             If mXR400.ReadFullField(tl) Then
             ElseIf mXR400.LastStatusCode <> RfidReader.StatusCodes.NoTag Then
                 RaiseEvent StatusChange(Me, ReaderTask.Errored)
-                mIsConnected = CBool(0)
+                mIsConnected = False
             End If
         Catch ex As Exception
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
-            mIsConnected = CBool(0)
+            mIsConnected = False
         End Try
         RaiseEvent RFIDTagsRead(Me, tl)
     End Sub
@@ -412,14 +412,14 @@ Public Class XR400Control
         Dim lT As ThreadTask = Task
         If Not mXR400.SetParameterBlock(lT.AntConfig) Then
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
-            mIsConnected = CBool(0)
+            mIsConnected = False
         End If
     End Sub
 
     Private Sub tsk_setinputnotify()
         If Not mXR400.setInputNotification(mInputsToMonitor, 0) Then
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
-            mIsConnected = CBool(0)
+            mIsConnected = False
         End If
     End Sub
 
@@ -427,7 +427,7 @@ Public Class XR400Control
         Dim lT As ThreadTask = Task
         If Not mXR400.setOutput(lT.OutputSelectionMask, lT.OutputLevel) Then
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
-            mIsConnected = CBool(0)
+            mIsConnected = False
         End If
     End Sub
 
@@ -440,7 +440,7 @@ Public Class XR400Control
             RaiseEvent ReaderStatusChange(Me, ant, comb)
         Else
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
-            mIsConnected = CBool(0)
+            mIsConnected = False
         End If
     End Sub
 
@@ -451,7 +451,7 @@ Public Class XR400Control
             RaiseEvent GetIOLevel(Me, inputs, outputs)
         Else
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
-            mIsConnected = CBool(0)
+            mIsConnected = False
         End If
     End Sub
 
@@ -513,7 +513,7 @@ Public Class XR400Control
         Return rawResp
     End Function
     Private Function restartServer() As Boolean
-        Dim lSuccess As Boolean = CBool(0)
+        Dim lSuccess As Boolean = False
         Dim lResponse As String = Nothing
         Try
             ' Success needs the restart request to return and the following query to return a
@@ -525,21 +525,21 @@ Public Class XR400Control
                 End If
             End If
         Catch ex As Exception
-            lSuccess = CBool(0)
+            lSuccess = False
         End Try
         Return lSuccess
     End Function
     Public Function RestartReader() As Boolean
-        Dim lSuccess As Boolean = CBool(0)
+        Dim lSuccess As Boolean = False
         'Try sending a restart request that immediately fails
         'because connection is lost.
         'then do request for ip
         'if it starts to respond, consider that a success
         Try
             ' A failed or throwing ping returns False before any web request is sent.
-            If Not My.Computer.Network.Ping(mIP) Then Return CBool(0)
+            If Not My.Computer.Network.Ping(mIP) Then Return False
         Catch ex As Exception
-            Return CBool(0)
+            Return False
         End Try
         lSuccess = restartServer()
         If lSuccess Then

@@ -22,7 +22,7 @@ Public Class ZebraComm
 		End Get
 	End Property
 	Private sp As SerialPort
-	Private st As New Object
+	Private portLock As New Object
 	Private isOn As Boolean
 	Private strLineBuffer As System.Text.StringBuilder = Nothing
 	Private bytesPhotoData As System.Text.StringBuilder = Nothing
@@ -54,7 +54,7 @@ Public Class ZebraComm
 		End Try
 	End Sub
 	Public Sub Open()
-		SyncLock st
+		SyncLock portLock
 			If sp.IsOpen Then
 				sp.Close()
 			End If
@@ -69,7 +69,7 @@ Public Class ZebraComm
 		End SyncLock
 	End Sub
 	Public Sub Open(ByVal PortName As String, ByVal BaudRate As Integer, ByVal Parity As IO.Ports.Parity, ByVal DataBits As Integer, ByVal StopBits As IO.Ports.StopBits, ByVal Handshake As IO.Ports.Handshake)
-		SyncLock st
+		SyncLock portLock
 			If sp.IsOpen Then
 				sp.Close()
 			End If
@@ -294,7 +294,7 @@ Public Class ZebraComm
 		' Caps pending replies at 1000 by dropping the oldest one.
 		SyncLock queue
 			If (queue.Count >= 1000) Then
-				Dim discard As String = queue.Dequeue
+				queue.Dequeue()
 			End If
 			queue.Enqueue(strLine)
 		End SyncLock
@@ -333,7 +333,7 @@ Public Class ZebraComm
 		Public Sub Store(ByVal b As Byte)
 			' Uses > rather than >=, so the history holds up to 5001 bytes.
 			While rxQueue.Count > rxStoreLimit
-				Dim discard As Byte = rxQueue.Dequeue
+				rxQueue.Dequeue()
 			End While
 			rxQueue.Enqueue(b)
 		End Sub
@@ -392,7 +392,7 @@ Public Class ZebraComm
 					dir = String.Concat(dir, "\")
 				End If
 				If Not IO.Directory.Exists(dir) Then
-					Dim dirinfo As IO.DirectoryInfo = IO.Directory.CreateDirectory(dir)
+					IO.Directory.CreateDirectory(dir)
 				End If
 				' A Static local in an instance method gives one lock per logger instance.
 				Static fileLock As New Object

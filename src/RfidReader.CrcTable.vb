@@ -286,13 +286,13 @@ Partial Public Class RfidReader
         ' raised without adding pairs, the new slots stay 0. If the count is lowered, any pair
         ' whose index falls beyond the new upper bound will throw.
         table(Holders.EmbeddedDataReader.ReadInt32(23912)) = Holders.EmbeddedDataReader.ReadInt32(23916)
-        ' _channelTable is assigned only after every slot has been written. Until this line it is
+        ' _crcTable is assigned only after every slot has been written. Until this line it is
         ' not set from here, so the framing and message code never see a half-filled table from
         ' this constructor. The runtime also makes other threads wait until the type initializer
-        ' finishes before they can use the class. Because the constructor is Shared, _channelTable
+        ' finishes before they can use the class. Because the constructor is Shared, _crcTable
         ' must itself be a shared field. The same array is then used by every RfidReader instance,
         ' so writing into it from one instance changes what every other instance reads.
-        _channelTable = table
+        _crcTable = table
     End Sub
 
 End Class

@@ -64,7 +64,7 @@ Partial Public Class RfidReader
     Private Shared Function ComputeCrc(ByVal startingIndex As Integer, ByVal endingIndex As Integer, ByVal buffer() As Byte) As Integer
         Dim checksum As Integer = EmbeddedDataReader.ReadInt32(19976)
         For i As Integer = startingIndex To endingIndex - EmbeddedDataReader.ReadInt32(19980) Step EmbeddedDataReader.ReadInt32(19992)
-            checksum = (checksum >> EmbeddedDataReader.ReadInt32(19984)) Xor _channelTable((checksum Xor buffer(i)) And EmbeddedDataReader.ReadInt32(19988))
+            checksum = (checksum >> EmbeddedDataReader.ReadInt32(19984)) Xor _crcTable((checksum Xor buffer(i)) And EmbeddedDataReader.ReadInt32(19988))
         Next i
         Return checksum Xor EmbeddedDataReader.ReadInt32(19996)
     End Function

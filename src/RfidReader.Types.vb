@@ -188,7 +188,7 @@ Partial Public Class RfidReader
 			' CByte throws OverflowException for values outside 0 to 255.
 			Record.Strength = CByte(Holders.EmbeddedDataReader.ReadInt32(26232))
 			Record.Quality = CByte(Holders.EmbeddedDataReader.ReadInt32(26236))
-			Holders.InstanceHolder0342.c6f78ea2e9481a70c65f0900b86da1614(Record.Payload)
+			Record.Payload.Clear()
 		End Sub
 	End Class
 #End Region
@@ -196,7 +196,7 @@ Partial Public Class RfidReader
 #Region " Methods "
 	Public Function SetFrequencyChannel(ByVal Powerlevel As Byte, ByVal Frequency As Byte) As Boolean
 		Dim tempData(Holders.EmbeddedDataReader.ReadInt32(21824) - 1), Response(Holders.EmbeddedDataReader.ReadInt32(21828) - 1) As Byte
-		If Not IsConnected Then Throw Holders.InstanceHolder1412.ce94284ffc3852a7e883c6b4408225146(Holders.EmbeddedStringReader.ReadString(70106))
+		If Not IsConnected Then Throw New InvalidOperationException(Holders.EmbeddedStringReader.ReadString(70106))
 		tempData(Holders.EmbeddedDataReader.ReadInt32(21832)) = CByte(Holders.EmbeddedDataReader.ReadInt32(21836))
 		tempData(Holders.EmbeddedDataReader.ReadInt32(21840)) = CByte(Holders.EmbeddedDataReader.ReadInt32(21844))
 		tempData(Holders.EmbeddedDataReader.ReadInt32(21848)) = CByte(Holders.EmbeddedDataReader.ReadInt32(21852))
