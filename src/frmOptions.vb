@@ -1,7 +1,5 @@
 Imports System.Data.OleDb
 Imports System.Management
-Imports JALMETRA.XR400.DeviceControl
-Imports JALMETRA.XR400.Infrastructure.Extensions
 Imports JALMETRA.XR400.Infrastructure
 Imports System.Windows.Forms.Design
 

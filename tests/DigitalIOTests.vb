@@ -1,7 +1,7 @@
 Imports System.Collections.Concurrent
 Imports Xunit
 
-' DIOControl as frmMain.4 starts it, against the I/O base stand-in.
+' DIOControl as frmMain.DevicesAndStart starts it, against the I/O base stand-in.
 Public MustInherit Class DigitalIOTestBase
     Implements IClassFixture(Of DioHostFixture), IDisposable
 

@@ -1,6 +1,6 @@
 Imports Xunit
 
-' DropShipManager as frmMain.4 starts it, against the ConnectShip and SQL Server stand-ins.
+' DropShipManager as frmMain.DevicesAndStart starts it, against the ConnectShip and SQL Server stand-ins.
 <Collection("sql")>
 Public Class DropShipTests
     Implements IClassFixture(Of DropShipHostFixture)

@@ -1,7 +1,7 @@
 Imports System.Collections.Concurrent
 Imports Xunit
 
-' PrinterControl as frmMain.4 sets it up, against the stand-in printers on pseudo serial ports.
+' PrinterControl as frmMain.DevicesAndStart sets it up, against the stand-in printers on pseudo serial ports.
 Public Class PrinterTests
     Implements IClassFixture(Of PrinterHostFixture)
 

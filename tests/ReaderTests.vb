@@ -1,7 +1,7 @@
 Imports System.Collections.Concurrent
 Imports Xunit
 
-' XR400Control as frmMain.4 creates it, against the reader stand-in.
+' XR400Control as frmMain.DevicesAndStart creates it, against the reader stand-in.
 Public Class ReaderTests
     Implements IClassFixture(Of RfidHostFixture)
 

@@ -1,7 +1,7 @@
 Imports System.Collections.Concurrent
 Imports Xunit
 
-' ShippingManager as frmMain.4 initializes it (reader, three printers, digital I/O), with the I/O
+' ShippingManager as frmMain.DevicesAndStart initializes it (reader, three printers, digital I/O), with the I/O
 ' base stand-in. Tags cannot be matched while RFIDTag's hidden ID format reads as empty, so these
 ' tests drive the run's controls and the allow-skip input.
 <Collection("dio")>

@@ -1,4 +1,3 @@
-Imports Outbound_Verify.RenleTro
 Imports Holders
 
 Partial Public Class frmMain

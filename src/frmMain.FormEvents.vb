@@ -1,9 +1,4 @@
-Imports DataTypes
-Imports Outbound_Verify.PrintNode
-Imports Outbound_Verify.Common
-Imports RenleTro.Common
 Imports RenleTro.Windows.Forms
-Imports Outbound_Verify.frmMain.ApplicationMode
 Imports Holders
 Imports System.ComponentModel
 Imports System.Drawing.Printing
@@ -191,7 +186,7 @@ Partial Public Class frmMain
 
             BigMessageBox.Show("Last label printed successfully.", "Printing Last Label", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
         Else
-            Dim tmpResult = BigMessageBox.Show("There has been no qualifying label before this one. Continue printing label?", "Printing Last Label", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly)
+            BigMessageBox.Show("There has been no qualifying label before this one. Continue printing label?", "Printing Last Label", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2, MessageBoxOptions.DefaultDesktopOnly)
         End If
     End Sub
     Private Sub HandleOptionsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOptions.Click

@@ -16,7 +16,7 @@ Partial Class frmMain
         If orders Is Nothing Then
             Return
         End If
-        Holders.InstanceHolder0142.c6f78ea2e9481a70c65f0900b86da1614(Me)
+        Me.SuspendLayout()
         ' The message tells the operator whether orders must be loaded in sequence or in any
         ' order.
         If Not _shippingManager.AllowLoadInAnyOrder Then
@@ -31,14 +31,14 @@ Partial Class frmMain
             Dim item As ListViewItem = lvwOrders.Items(i)
             item.SubItems(Holders.EmbeddedDataReader.ReadInt32(6300)).Text = orders(i).CurrentQty.ToString()
             If orders(i).IsComplete Then
-                Holders.InstanceHolder027.c6f78ea2e9481a70c65f0900b86da1614(item, Holders.InstanceHolder0952.ce94284ffc3852a7e883c6b4408225146())
+                item.BackColor = Color.PaleGreen
             End If
             ' The total is summed from every order's CurrentQty on each refresh, not kept as a
             ' running count, so it always matches the list.
             totalQty += orders(i).CurrentQty
         Next
         lblTotalOrderCurrentQty.Text = totalQty.ToString()
-        Holders.InstanceHolder0833.c6f78ea2e9481a70c65f0900b86da1614(Me)
+        Me.ResumeLayout()
     End Sub
 
     ''' <summary>
@@ -59,7 +59,7 @@ Partial Class frmMain
             ' The order is read from OrderList again rather than from the local orders, so both
             ' reads must give the same list for the bounds test above to hold.
             Dim order As DataTypes.OrderDetail = _shippingManager.OrderList(_currentIndex)
-            Holders.InstanceHolder0142.c6f78ea2e9481a70c65f0900b86da1614(Me)
+            Me.SuspendLayout()
             Dim totalQty As Integer = Holders.EmbeddedDataReader.ReadInt32(6316)
             ' lvwLineItems rows are reached by the same index as order.LineItems. The view
             ' must already hold one row per line item in that order, or Items(i) throws.
@@ -67,12 +67,12 @@ Partial Class frmMain
                 Dim item As ListViewItem = lvwLineItems.Items(i)
                 item.SubItems(Holders.EmbeddedDataReader.ReadInt32(6328)).Text = order.LineItems(i).CurrentQty.ToString()
                 If order.LineItems(i).IsComplete Then
-                    Holders.InstanceHolder027.c6f78ea2e9481a70c65f0900b86da1614(item, Holders.InstanceHolder0952.ce94284ffc3852a7e883c6b4408225146())
+                    item.BackColor = Color.PaleGreen
                 End If
                 totalQty += order.LineItems(i).CurrentQty
             Next
             lblTotalLineItemCurrentQty.Text = totalQty.ToString(Holders.EmbeddedStringReader.ReadString(28600))
-            Holders.InstanceHolder0833.c6f78ea2e9481a70c65f0900b86da1614(Me)
+            Me.ResumeLayout()
         Else
             lvwLineItems.Items.Clear()
         End If
@@ -115,7 +115,7 @@ Partial Class frmMain
         lvwLineItems.Items.Clear()
         lblTotalLineItemCurrentQty.Text = Nothing
         lblTotalLineItemExpQty.Text = Nothing
-        Holders.InstanceHolder133.c6f78ea2e9481a70c65f0900b86da1614(Me)
+        Me.Refresh()
     End Sub
 
     ''' <summary>
@@ -123,9 +123,9 @@ Partial Class frmMain
     ''' below describes a button in one line.
     ''' </summary>
     Private Sub ConfigureButton(button As System.Windows.Forms.Button, visible As Boolean, enabled As Boolean, image As System.Drawing.Image, caption As String)
-        Holders.InstanceHolder1282.c6f78ea2e9481a70c65f0900b86da1614(button, visible)
-        Holders.ThemeAnchor.c6f78ea2e9481a70c65f0900b86da1614(button, enabled)
-        Holders.InstanceHolder143.c6f78ea2e9481a70c65f0900b86da1614(button, image)
+        button.Visible = visible
+        button.Enabled = enabled
+        button.Image = image
         button.Text = caption
     End Sub
 
@@ -137,24 +137,24 @@ Partial Class frmMain
         Select Case _shippingManager.State
             Case ShippingManager.RunStates.Initializing
                 lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28611)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder0723.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.ForeColor = Color.Black
+                lblStatus.BackColor = Color.Yellow
             Case ShippingManager.RunStates.Stopped
                 lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28626)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder082.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.ClaimAnchor.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.ForeColor = Color.White
+                lblStatus.BackColor = Color.Red
             Case ShippingManager.RunStates.Running
                 lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28641)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder0733.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.ForeColor = Color.Black
+                lblStatus.BackColor = Color.LimeGreen
             Case ShippingManager.RunStates.Paused
                 lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28656)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel152.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.Sentinel054.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.ForeColor = Color.Black
+                lblStatus.BackColor = Color.Orange
             Case ShippingManager.RunStates.Complete
                 lblStatus.Text = Holders.EmbeddedStringReader.ReadString(28669)
-                Holders.Sentinel077.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.InstanceHolder082.ce94284ffc3852a7e883c6b4408225146())
-                Holders.Sentinel024.c6f78ea2e9481a70c65f0900b86da1614(lblStatus, Holders.DefaultHolder121.ce94284ffc3852a7e883c6b4408225146())
+                lblStatus.ForeColor = Color.White
+                lblStatus.BackColor = Color.Blue
         End Select
         Select Case _shippingManager.State
             Case ShippingManager.RunStates.Initializing

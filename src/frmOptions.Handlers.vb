@@ -1,5 +1,4 @@
 Imports Holders
-Imports RenleTro.CW
 
 Partial Public Class frmOptions
     Inherits System.Windows.Forms.Form

@@ -50,12 +50,12 @@ Partial Public Class frmMain
         End If
 
         '''''''''''''''''''''''''''''''''''''''''
-        'Load the Jalvavia S2S label...
+        'Load the Walmart S2S label...
         '''''''''''''''''''''''''''''''''''''''''
-        Dim jalvaviaS2STmp As ShippingLabel = ResolveJalvaviaS2SLabel()
+        Dim walmartS2STmp As ShippingLabel = ResolveWalmartS2SLabel()
         ' Assigned even when Nothing, so a missing S2S template is reported but does not stop the
         ' build.
-        OrderDetailObj.WalmartS2SLabelTemplate = jalvaviaS2STmp
+        OrderDetailObj.WalmartS2SLabelTemplate = walmartS2STmp
 
 
         '''''''''''''''''''''
@@ -279,11 +279,11 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Falls back to a shipping template under the shared key, not to an S2S-specific one.
     ''' </summary>
-    Private Function ResolveJalvaviaS2SLabel() As ShippingLabel
+    Private Function ResolveWalmartS2SLabel() As ShippingLabel
         Dim ShpTemplate As ShippingLabel
 
-        'Look for the Jalvavia S2S Label Template
-        ShpTemplate = LoadJalvaviaS2SLabel()
+        'Look for the Walmart S2S Label Template
+        ShpTemplate = LoadWalmartS2SLabel()
 
         If ShpTemplate Is Nothing Then
             ShpTemplate = LoadShippingLabel(EmbeddedStringReader.ReadString(25206))
@@ -404,22 +404,22 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Same pattern as LoadShippingLabel, with no partner key.
     ''' </summary>
-    Private Function LoadJalvaviaS2SLabel() As ShippingLabel
-        Dim JalvaviaS2SLabelTemplateStr As String
-        Dim JalvaviaS2SLabel As ShippingLabel = Nothing
+    Private Function LoadWalmartS2SLabel() As ShippingLabel
+        Dim WalmartS2SLabelTemplateStr As String
+        Dim WalmartS2SLabel As ShippingLabel = Nothing
 
-        JalvaviaS2SLabelTemplateStr = _database.LookupWalmartS2SLabelTemplate()
+        WalmartS2SLabelTemplateStr = _database.LookupWalmartS2SLabelTemplate()
 
         Try
             Logger.Log(EmbeddedStringReader.ReadString(26460), _
-                       EmbeddedStringReader.ReadString(26521) & JalvaviaS2SLabelTemplateStr)
+                       EmbeddedStringReader.ReadString(26521) & WalmartS2SLabelTemplateStr)
         Catch ex As Exception
         End Try
 
         Dim LabelFmt As String = EmbeddedStringReader.ReadString(7067)
-        If JalvaviaS2SLabelTemplateStr IsNot Nothing Then
-            JalvaviaS2SLabel = New ShippingLabel(JalvaviaS2SLabelTemplateStr)
-            LabelFmt = JalvaviaS2SLabel.LabelFormat
+        If WalmartS2SLabelTemplateStr IsNot Nothing Then
+            WalmartS2SLabel = New ShippingLabel(WalmartS2SLabelTemplateStr)
+            LabelFmt = WalmartS2SLabel.LabelFormat
         End If
 
         Try
@@ -427,7 +427,7 @@ Partial Public Class frmMain
         Catch ex As Exception
         End Try
 
-        Return JalvaviaS2SLabel
+        Return WalmartS2SLabel
 
     End Function
 
