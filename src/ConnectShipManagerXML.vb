@@ -86,10 +86,10 @@ Public Class ConnectShipManagerXML
 
 
         'Send the settings to CONNECT to test the TCP connection
-        Dim ErrorMessage As String = Nothing
+        Dim ResponseText As String = Nothing
 
         'Do it
-        Return PGClient.ExecuteTransaction(EmbeddedStringReader.ReadString(182), ErrorMessage)
+        Return PGClient.ExecuteTransaction(EmbeddedStringReader.ReadString(182), ResponseText)
 
     End Function 'Test
 
@@ -123,7 +123,7 @@ Public Class ConnectShipManagerXML
         ' Directory.CreateDirectory also creates any missing parent folders. The folder must
         ' exist before the first WriteAllText.
         If Not Directory.Exists(EmbeddedStringReader.ReadString(667)) Then
-            Dim squirrel As DirectoryInfo = Directory.CreateDirectory(EmbeddedStringReader.ReadString(667))
+            Directory.CreateDirectory(EmbeddedStringReader.ReadString(667))
         End If
 
         ' ErrorList is ByRef, so a list created here is handed back to the caller.
@@ -136,7 +136,7 @@ Public Class ConnectShipManagerXML
             Dim Status As Boolean
             Dim ShipFileName As String
             Dim ServerFileName As String
-            Dim ServerString As String
+            Dim ServerPath As String
 
             '*************************************************************************************************************
             'Ship Action
@@ -164,14 +164,14 @@ Public Class ConnectShipManagerXML
             '******************************************************************
             'Label Processing
             '******************************************************************
-            Dim ErrorMessage As String = Nothing
-            ' ErrorMessage receives the server response text on success. It is saved and
+            Dim ResponseText As String = Nothing
+            ' ResponseText receives the server response text on success. It is saved and
             ' parsed as the response body below.
-            Status = PGClient.ExecuteTransaction(ShipXML, ErrorMessage)
+            Status = PGClient.ExecuteTransaction(ShipXML, ResponseText)
 
             If Not (Status) Then
 
-                ' The message comes from LastExecuteErrorMsg, not from ErrorMessage.
+                ' The message comes from LastExecuteErrorMsg, not from ResponseText.
                 ErrorList.Add(String.Format(EmbeddedStringReader.ReadString(869), PGClient.LastExecuteErrorMsg))
                 Return False
 
@@ -181,14 +181,14 @@ Public Class ConnectShipManagerXML
             ServerFileName = DocNumPath & EmbeddedStringReader.ReadString(962)
             ' The response is saved before parsing, so a response that cannot be parsed is
             ' still kept on disk.
-            ServerString = Path.Combine(EmbeddedStringReader.ReadString(667), ServerFileName & EmbeddedStringReader.ReadString(860))
+            ServerPath = Path.Combine(EmbeddedStringReader.ReadString(667), ServerFileName & EmbeddedStringReader.ReadString(860))
 
             'File's write out
-            File.WriteAllText(ServerString, ErrorMessage)
+            File.WriteAllText(ServerPath, ResponseText)
 
 
             'Parse the response XML
-            Dim ls As ShipResponse = GetLabelShipping(ErrorMessage)
+            Dim ls As ShipResponse = GetLabelShipping(ResponseText)
 
             ' Nothing covers a load or parse exception as well as a missing first node.
             If ls Is Nothing Then
@@ -288,7 +288,7 @@ Public Class ConnectShipManagerXML
         End If
 
         If Not Directory.Exists(EmbeddedStringReader.ReadString(667)) Then
-            Dim squirrel As DirectoryInfo = Directory.CreateDirectory(EmbeddedStringReader.ReadString(667))
+            Directory.CreateDirectory(EmbeddedStringReader.ReadString(667))
         End If
 
         If ErrorList Is Nothing Then
@@ -299,7 +299,7 @@ Public Class ConnectShipManagerXML
             Dim Status As Boolean
             Dim VoidPath As String
             Dim VoidFileName As String
-            Dim ServerString As String
+            Dim ServerPath As String
             Dim ServerFileName As String
             Dim vi As VoidResponse
 
@@ -324,10 +324,10 @@ Public Class ConnectShipManagerXML
 
             '******************************************************************
             'Void processing
-            Dim ErrorMessage As String = Nothing
-            ' On success ErrorMessage holds the void response text, which is saved and parsed
+            Dim ResponseText As String = Nothing
+            ' On success ResponseText holds the void response text, which is saved and parsed
             ' below.
-            Status = PGClient.ExecuteTransaction(VoidXML, ErrorMessage)
+            Status = PGClient.ExecuteTransaction(VoidXML, ResponseText)
 
             If Not (Status) Then
 
@@ -338,13 +338,13 @@ Public Class ConnectShipManagerXML
 
             'Save the server response
             ServerFileName = DocNumPath & EmbeddedStringReader.ReadString(962)
-            ServerString = Path.Combine(EmbeddedStringReader.ReadString(667), ServerFileName & EmbeddedStringReader.ReadString(860))
+            ServerPath = Path.Combine(EmbeddedStringReader.ReadString(667), ServerFileName & EmbeddedStringReader.ReadString(860))
 
             'File's write out
-            File.WriteAllText(ServerString, ErrorMessage)
+            File.WriteAllText(ServerPath, ResponseText)
 
 
-            vi = GetVoidInfo(ErrorMessage)
+            vi = GetVoidInfo(ResponseText)
 
             If vi Is Nothing Then
 
