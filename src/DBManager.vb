@@ -61,7 +61,7 @@ Public Class DBManager
                 mSqlDr = mSqlCmd.ExecuteReader
                 Try
                     If (mSqlDr.Read) Then
-                        mReturnStr = CStr(mSqlDr(Locale.Lookup(LocalizedString.Cigarette_Brand))).Trim
+                        mReturnStr = CStr(mSqlDr(Locale.Lookup(LocalizedString.Dat_Shipper))).Trim
                     End If
                 Catch ex As Exception
                     AppStartup.WriteLogEntry(Locale.Lookup(LocalizedString.Error_Caption3) & ex.Message)

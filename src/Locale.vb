@@ -4,7 +4,7 @@
 ''' </summary>
 Public Enum LocalizedString
     BUPartner_Param
-    Cigarette_Brand
+    Dat_Shipper
     Dat_BUPartner
     Dat_CasePackQty
     Dat_Description
@@ -96,7 +96,7 @@ Public NotInheritable Class Locale
 
     Private Shared ReadOnly Texts As New Dictionary(Of LocalizedString, String) From {
         {LocalizedString.BUPartner_Param, "@BUPartner"},
-        {LocalizedString.Cigarette_Brand, "Shipper"},
+        {LocalizedString.Dat_Shipper, "Shipper"},
         {LocalizedString.Dat_BUPartner, "BUPartner"},
         {LocalizedString.Dat_CasePackQty, "CasePackQty"},
         {LocalizedString.Dat_Description, "Description"},
