@@ -92,7 +92,7 @@ Public Class MultiItemPackListLabel
                                                      Pkg.DelItem.CPO.PadRight(15, " "c).Substring(0, 15))
 
             Dim sDetailLine As String
-            Dim FirstLineEteBarLineNum = 329 + 300
+            Dim FirstDetailLinePosition = 329 + 300
             Dim LineHeight = 18
             Dim DetailsLines As String = ""
 
@@ -108,7 +108,7 @@ Public Class MultiItemPackListLabel
                                             HTMLEncodePrintCChars(pdi.ProductId.PadRight(18, " "c).Substring(0, 18)), _
                                             HTMLEncodePrintCChars(pdi.Description.PadRight(27, " "c).Substring(0, 27)), _
                                             pdi.ExpQty.ToString())
-                DetailsLines = DetailsLines & String.Format(ITEM_DETAIL_LINE_TEMPLATE, FirstLineEteBarLineNum + _
+                DetailsLines = DetailsLines & String.Format(ITEM_DETAIL_LINE_TEMPLATE, FirstDetailLinePosition + _
                                                                        (LineHeight * (i - 1)), sDetailLine) & Chr(13)
             Next
 
@@ -160,7 +160,7 @@ Public Class MultiItemPackListLabel
                                                      Pkg.DelItem.CPO.PadRight(15, " "c).Substring(0, 15))
 
             Dim sDetailLine As String
-            Dim FirstLineEteBarLineNum = 234 + 300
+            Dim FirstDetailLinePosition = 234 + 300
             Dim LineHeight = 18
             Dim DetailsLines As String = ""
             ' Later pages read Order.LineItems, not DelDoc.Items as page 1 does. Page 1 holds 45
@@ -182,7 +182,7 @@ Public Class MultiItemPackListLabel
                                             pdi.ExpQty.ToString())
                 ' No separator is added here, unlike page 1, because each field already ends with
                 ' ^FS.
-                DetailsLines = DetailsLines & String.Format(ITEM_DETAIL_LINE_TEMPLATE, FirstLineEteBarLineNum + _
+                DetailsLines = DetailsLines & String.Format(ITEM_DETAIL_LINE_TEMPLATE, FirstDetailLinePosition + _
                                                                        (LineHeight * i), sDetailLine)
             Next
 

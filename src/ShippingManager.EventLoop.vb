@@ -161,7 +161,7 @@ Partial Public Class ShippingManager
               Case ShipEventTypes.ContinueShipPackage
                 ' Items are confirmed only when a quaternary package exists, but the pending
                 ' package is staged either way.
-                If _currentRun.QuaternaryPackage IsNot Nothing Then
+                If _currentRun.StagedPackage IsNot Nothing Then
                   ConfirmPackageItems()
                 End If
                 StagePendingPackage()
@@ -190,7 +190,7 @@ Partial Public Class ShippingManager
               Case ShipEventTypes.StopShipping
                 ChangeState(RunStates.Stopped)
               Case ShipEventTypes.ContinueShipPackage
-                If _currentRun.QuaternaryPackage IsNot Nothing Then
+                If _currentRun.StagedPackage IsNot Nothing Then
                   ConfirmPackageItems()
                 End If
                 StagePendingPackage()

@@ -201,10 +201,10 @@ Partial Public Class ShippingManager
         ' Once everything is scanned, release the package only if one exists, then always switch
         ' to the split state.
         If (Me._currentRun.IsFullyScanned) Then
-            If (Me._currentRun.QuinaryPackage IsNot Nothing) Then
+            If (Me._currentRun.CurrentPackage IsNot Nothing) Then
                 Me.ReleaseCurrentPackage()
             End If
-            Me.LogInfo("FlushPackageProduct()", "NOT WANTED = {0}", Me._currentRun.TertiaryQueue.Count)
+            Me.LogInfo("FlushPackageProduct()", "NOT WANTED = {0}", Me._currentRun.GoodsIssuedQueue.Count)
             Me.ChangeState(RunStates.SHIPMENT_SPLIT)
         End If
 

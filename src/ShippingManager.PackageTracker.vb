@@ -19,7 +19,7 @@ Partial Public Class ShippingManager
         End If
 
         If Not IO.Directory.Exists(Folder) Then
-            Dim FolderInfo As IO.DirectoryInfo = IO.Directory.CreateDirectory(Folder)
+            IO.Directory.CreateDirectory(Folder)
         End If
 
         ' A Static local in an instance method gives each ShippingManager instance its own lock,
@@ -35,7 +35,7 @@ Partial Public Class ShippingManager
         Dim FileName As String = Name & EmbeddedStringReader.ReadString(18104)
 
         If Not IO.Directory.Exists(EmbeddedStringReader.ReadString(67164)) Then
-            Dim FolderInfo As IO.DirectoryInfo = IO.Directory.CreateDirectory(EmbeddedStringReader.ReadString(67164))
+            IO.Directory.CreateDirectory(EmbeddedStringReader.ReadString(67164))
         End If
 
         Static ArchiveLock As Object = New Object
@@ -72,12 +72,12 @@ Partial Public Class ShippingManager
         Public LastMatched As DataTypes.PackageDetail = Nothing
 
         Public PendingQueue As New Queue(Of DataTypes.PackageDetail)
-        Public SecondaryPackage As DataTypes.PackageDetail = Nothing
-        Public SlotTwoPackage As DataTypes.PackageDetail = Nothing
-        Public QuaternaryPackage As DataTypes.PackageDetail = Nothing
-        Public SecondaryQueue As New Queue(Of DataTypes.PackageDetail)
-        Public QuinaryPackage As DataTypes.PackageDetail = Nothing
-        Public TertiaryQueue As New Queue(Of DataTypes.PackageDetail)
+        Public PendingPackage As DataTypes.PackageDetail = Nothing
+        Public GoodsIssuePackage As DataTypes.PackageDetail = Nothing
+        Public StagedPackage As DataTypes.PackageDetail = Nothing
+        Public ConfirmedQueue As New Queue(Of DataTypes.PackageDetail)
+        Public CurrentPackage As DataTypes.PackageDetail = Nothing
+        Public GoodsIssuedQueue As New Queue(Of DataTypes.PackageDetail)
         Public MatchedQueue As New Queue(Of DataTypes.PackageDetail)
 
         Private _isSealed As Boolean
@@ -112,8 +112,8 @@ Partial Public Class ShippingManager
         End Property
 
         ''' <summary>
-        ''' LastMatched, QuinaryPackage, TertiaryQueue and MatchedQueue are not counted. For
-        ''' example, 3 unscanned packages, 1 pending package and a SecondaryPackage give 5.
+        ''' LastMatched, CurrentPackage, GoodsIssuedQueue and MatchedQueue are not counted. For
+        ''' example, 3 unscanned packages, 1 pending package and a PendingPackage give 5.
         ''' </summary>
         Public ReadOnly Property TotalCount As Integer
             Get
@@ -122,11 +122,11 @@ Partial Public Class ShippingManager
                 Count += AllPackages.Count
                 Count += PendingQueue.Count
 
-                If (Me.SecondaryPackage IsNot Nothing) Then Count += 1
-                If (Me.SlotTwoPackage IsNot Nothing) Then Count += 1
-                If (Me.QuaternaryPackage IsNot Nothing) Then Count += 1
+                If (Me.PendingPackage IsNot Nothing) Then Count += 1
+                If (Me.GoodsIssuePackage IsNot Nothing) Then Count += 1
+                If (Me.StagedPackage IsNot Nothing) Then Count += 1
 
-                Count += SecondaryQueue.Count
+                Count += ConfirmedQueue.Count
 
                 Return Count
             End Get
@@ -140,7 +140,7 @@ Partial Public Class ShippingManager
                     Return 0
                 End If
 
-                If (Me.AllPackages.Count = 0) AndAlso (Me.LastMatched Is Nothing) AndAlso (Me.SecondaryPackage Is Nothing) AndAlso (Me.SlotTwoPackage Is Nothing) AndAlso (Me.QuaternaryPackage Is Nothing) AndAlso (Me.SecondaryQueue.Count = 0) Then
+                If (Me.AllPackages.Count = 0) AndAlso (Me.LastMatched Is Nothing) AndAlso (Me.PendingPackage Is Nothing) AndAlso (Me.GoodsIssuePackage Is Nothing) AndAlso (Me.StagedPackage Is Nothing) AndAlso (Me.ConfirmedQueue.Count = 0) Then
                     Return 0
                 End If
 
@@ -168,7 +168,7 @@ Partial Public Class ShippingManager
             Get
                 ' And evaluates both sides. With an expected count of 5, one out-of-sequence
                 ' carton and 4 scanned, this is True only when TotalCount is 0.
-                Return (Me.TertiaryQueue.Count + _scannedCount = _expectedCount) And (Me.TotalCount = 0)
+                Return (Me.GoodsIssuedQueue.Count + _scannedCount = _expectedCount) And (Me.TotalCount = 0)
             End Get
         End Property
 
@@ -239,24 +239,24 @@ Partial Public Class ShippingManager
                     Return Carton
                 End If
             Next
-            If (Me.SecondaryPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.SecondaryPackage.SGTIN96Value)) Then
-                Return Me.SecondaryPackage
+            If (Me.PendingPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.PendingPackage.SGTIN96Value)) Then
+                Return Me.PendingPackage
             End If
-            If (Me.SlotTwoPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.SlotTwoPackage.SGTIN96Value)) Then
-                Return Me.SlotTwoPackage
+            If (Me.GoodsIssuePackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.GoodsIssuePackage.SGTIN96Value)) Then
+                Return Me.GoodsIssuePackage
             End If
-            If (Me.QuaternaryPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.QuaternaryPackage.SGTIN96Value)) Then
-                Return Me.QuaternaryPackage
+            If (Me.StagedPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.StagedPackage.SGTIN96Value)) Then
+                Return Me.StagedPackage
             End If
-            For Each Carton In Me.SecondaryQueue
+            For Each Carton In Me.ConfirmedQueue
                 If (SGTIN.Equals(Carton.SGTIN96Value)) Then
                     Return Carton
                 End If
             Next
-            If (Me.QuinaryPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.QuinaryPackage.SGTIN96Value)) Then
-                Return Me.QuinaryPackage
+            If (Me.CurrentPackage IsNot Nothing) AndAlso (SGTIN.Equals(Me.CurrentPackage.SGTIN96Value)) Then
+                Return Me.CurrentPackage
             End If
-            For Each Carton In Me.TertiaryQueue
+            For Each Carton In Me.GoodsIssuedQueue
                 If (SGTIN.Equals(Carton.SGTIN96Value)) Then
                     Return Carton
                 End If
@@ -271,12 +271,12 @@ Partial Public Class ShippingManager
             AppendPackageSection(Sb, "CartonsToScan", Me.AllPackages)
             AppendPackageSection(Sb, EmbeddedStringReader.ReadString(60729), Me.LastMatched)
             AppendPackageSection(Sb, "CartonsAlreadyScanned", Me.PendingQueue)
-            AppendPackageSection(Sb, "CartonScannedFrom", Me.SecondaryPackage)
-            AppendPackageSection(Sb, "CartonScannedTo", Me.SlotTwoPackage)
-            AppendPackageSection(Sb, EmbeddedStringReader.ReadString(67432), Me.QuaternaryPackage)
-            AppendPackageSection(Sb, EmbeddedStringReader.ReadString(67471), Me.SecondaryQueue)
-            AppendPackageSection(Sb, "CartonScannedNotInOrder", Me.QuinaryPackage)
-            AppendPackageSection(Sb, "CartonScannedOutOfSequence", Me.TertiaryQueue)
+            AppendPackageSection(Sb, "CartonScannedFrom", Me.PendingPackage)
+            AppendPackageSection(Sb, "CartonScannedTo", Me.GoodsIssuePackage)
+            AppendPackageSection(Sb, EmbeddedStringReader.ReadString(67432), Me.StagedPackage)
+            AppendPackageSection(Sb, EmbeddedStringReader.ReadString(67471), Me.ConfirmedQueue)
+            AppendPackageSection(Sb, "CartonScannedNotInOrder", Me.CurrentPackage)
+            AppendPackageSection(Sb, "CartonScannedOutOfSequence", Me.GoodsIssuedQueue)
 
             Return Sb.ToString
         End Function
@@ -288,10 +288,10 @@ Partial Public Class ShippingManager
             Dim Sb = New System.Text.StringBuilder
 
             AppendPackageSection(Sb, EmbeddedStringReader.ReadString(60729), Me.LastMatched)
-            AppendPackageSection(Sb, "CartonScannedFrom", Me.SecondaryPackage)
-            AppendPackageSection(Sb, "CartonScannedTo", Me.SlotTwoPackage)
-            AppendPackageSection(Sb, EmbeddedStringReader.ReadString(67432), Me.QuaternaryPackage)
-            AppendPackageSection(Sb, "CartonScannedNotInOrder", Me.QuinaryPackage)
+            AppendPackageSection(Sb, "CartonScannedFrom", Me.PendingPackage)
+            AppendPackageSection(Sb, "CartonScannedTo", Me.GoodsIssuePackage)
+            AppendPackageSection(Sb, EmbeddedStringReader.ReadString(67432), Me.StagedPackage)
+            AppendPackageSection(Sb, "CartonScannedNotInOrder", Me.CurrentPackage)
 
             Return Sb.ToString
         End Function

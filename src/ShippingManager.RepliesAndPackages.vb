@@ -22,7 +22,7 @@ Partial Public Class ShippingManager
 
 
         'look for a sent goods issue package that matches.
-        Dim gipd As DataTypes.PackageDetail = _currentRun.SlotTwoPackage
+        Dim gipd As DataTypes.PackageDetail = _currentRun.GoodsIssuePackage
 
         If gipd Is Nothing Then
             LogAlert(My.Resources.LogRes_SMStateText, My.Resources.LogRes_WarnNotAwaitRegSAPSN)
@@ -38,7 +38,7 @@ Partial Public Class ShippingManager
 
         ' The slot is cleared once the IDs match, so each reply uses up the waiting package once.
         ' A second reply finds the slot empty and stops at the earlier check.
-        _currentRun.SlotTwoPackage = Nothing
+        _currentRun.GoodsIssuePackage = Nothing
 
         'package found.
         gipd.SetSAPReplyMsgNum(si.MessageNum)
@@ -54,7 +54,7 @@ Partial Public Class ShippingManager
                 _currentRun.MatchedQueue.Dequeue()
             End If
 
-            _currentRun.TertiaryQueue.Enqueue(gipd)
+            _currentRun.GoodsIssuedQueue.Enqueue(gipd)
 
             'increment confirmation amount
             gipd.LineItem.IncrementSAPConfirmedQty()
@@ -112,7 +112,7 @@ Partial Public Class ShippingManager
     Private Sub ProcessPackageScan()
         ' A completed package is released first, so the later checks only see the incomplete
         ' state.
-        If Not _currentRun.QuinaryPackage Is Nothing Then
+        If Not _currentRun.CurrentPackage Is Nothing Then
 
             LogStatus(My.Resources.LogRes_SMPackageScanText, My.Resources.LogRes_WarnReplacePkgComp)
 
@@ -121,7 +121,7 @@ Partial Public Class ShippingManager
         End If
 
 
-        If _currentRun.SecondaryQueue.Count = 0 AndAlso _currentRun.QuaternaryPackage IsNot Nothing Then
+        If _currentRun.ConfirmedQueue.Count = 0 AndAlso _currentRun.StagedPackage IsNot Nothing Then
 
             LogStatus(My.Resources.LogRes_SMPackageScanText, My.Resources.LogRes_WarnReplacePkgIncomp)
 
@@ -129,7 +129,7 @@ Partial Public Class ShippingManager
 
         End If
 
-        If _currentRun.SecondaryQueue.Count = 0 Then
+        If _currentRun.ConfirmedQueue.Count = 0 Then
             LogStatus(My.Resources.LogRes_SMPackageScanText, My.Resources.LogRes_WarnNoPackageQueued)
             Exit Sub
         End If
@@ -137,9 +137,9 @@ Partial Public Class ShippingManager
         'get package info.
         Dim d As DataTypes.PackageDetail
 
-        ' The dequeued package becomes QuinaryPackage, so the next scan releases it first.
-        d = _currentRun.SecondaryQueue.Dequeue()
-        _currentRun.QuinaryPackage = d
+        ' The dequeued package becomes CurrentPackage, so the next scan releases it first.
+        d = _currentRun.ConfirmedQueue.Dequeue()
+        _currentRun.CurrentPackage = d
 
         LogPackageDetail(My.Resources.LogRes_SMPackageScanText, d)
 
@@ -162,14 +162,14 @@ Partial Public Class ShippingManager
     End Sub
     Private Sub ReleaseCurrentPackage()
 
-        Dim d As DataTypes.PackageDetail = _currentRun.QuinaryPackage
+        Dim d As DataTypes.PackageDetail = _currentRun.CurrentPackage
         If d Is Nothing Then
             LogStatus(My.Resources.LogRes_SMReleaseText, My.Resources.LogRes_WarnProcPkgCompFin)
             Exit Sub
         End If
 
 
-        _currentRun.QuinaryPackage = Nothing
+        _currentRun.CurrentPackage = Nothing
 
 
         LogPackageDetail(My.Resources.LogRes_SMReleaseText, d)
@@ -206,7 +206,7 @@ Partial Public Class ShippingManager
 
 
     Private Function AdvancePackage() As Boolean
-        If _currentRun.SecondaryPackage IsNot Nothing Then
+        If _currentRun.PendingPackage IsNot Nothing Then
             LogAlert(My.Resources.LogRes_SMAdvanceText, My.Resources.LogRes_WarnPrevPkgPending)
             Return False
         End If
@@ -218,7 +218,7 @@ Partial Public Class ShippingManager
 
         ' While a goods issue is still awaiting its reply, no new package is dequeued. Instead the
         ' current package is completed, or the call fails if there is none.
-        If _currentRun.SlotTwoPackage IsNot Nothing Then
+        If _currentRun.GoodsIssuePackage IsNot Nothing Then
             If _currentPackage IsNot Nothing Then
                 SetStatusMessage(My.Resources.LogRes_StatusPkgComplete)
                 ' This blocks the calling thread for half a second after the status is set.
@@ -233,13 +233,13 @@ Partial Public Class ShippingManager
             Return False
         End If
 
-        ' SlotTwoPackage is set before CompletePackage, so ProcessReply can match the reply to
+        ' GoodsIssuePackage is set before CompletePackage, so ProcessReply can match the reply to
         ' this package.
         Dim d As DataTypes.PackageDetail = _currentRun.PendingQueue.Dequeue()
         _currentPackage = d
-        _currentRun.SecondaryPackage = d
+        _currentRun.PendingPackage = d
         PrintShippingLabels(d)
-        _currentRun.SlotTwoPackage = d
+        _currentRun.GoodsIssuePackage = d
         CompletePackage(d)
 
         LogPackageDetail(My.Resources.LogRes_SMAdvanceText, d)

@@ -155,21 +155,21 @@ Partial Public Class ShippingManager
 
     Private Sub StagePendingPackage()
 
-        If _currentRun.SecondaryPackage Is Nothing Then
+        If _currentRun.PendingPackage Is Nothing Then
             LogStatus(EmbeddedStringReader.ReadString(23432), EmbeddedStringReader.ReadString(62772))
             Return
         End If
 
         ' A package waiting for confirmation is never overwritten. Staging waits until
         ' ConfirmPackageItems has taken it.
-        If _currentRun.QuaternaryPackage IsNot Nothing Then
+        If _currentRun.StagedPackage IsNot Nothing Then
             LogStatus(EmbeddedStringReader.ReadString(23432), EmbeddedStringReader.ReadString(62835))
             Return
         End If
 
-        Dim packageDetail As DataTypes.PackageDetail = _currentRun.SecondaryPackage
-        _currentRun.QuaternaryPackage = packageDetail
-        _currentRun.SecondaryPackage = Nothing
+        Dim packageDetail As DataTypes.PackageDetail = _currentRun.PendingPackage
+        _currentRun.StagedPackage = packageDetail
+        _currentRun.PendingPackage = Nothing
         LogPackageDetail(EmbeddedStringReader.ReadString(23432), packageDetail)
         AdvancePackage()
 
@@ -180,7 +180,7 @@ Partial Public Class ShippingManager
     ''' </summary>
     Private Sub ConfirmPackageItems()
 
-        If _currentRun.QuaternaryPackage Is Nothing Then
+        If _currentRun.StagedPackage Is Nothing Then
             LogStatus(EmbeddedStringReader.ReadString(62888), EmbeddedStringReader.ReadString(62915))
             Return
         End If
@@ -188,12 +188,12 @@ Partial Public Class ShippingManager
         Dim deliveryItems As List(Of DataTypes.DeliveryItem)
         Dim errText As String
         Dim success As Boolean
-        Dim packageDetail As DataTypes.PackageDetail = _currentRun.QuaternaryPackage
+        Dim packageDetail As DataTypes.PackageDetail = _currentRun.StagedPackage
         ' The package is released and counted before the ERP query. A failed query does not undo
         ' the confirmation, and the package is still logged and processed.
-        _currentRun.QuaternaryPackage = Nothing
+        _currentRun.StagedPackage = Nothing
         packageDetail.LineItem.IncrementLabeledQty()
-        _currentRun.SecondaryQueue.Enqueue(packageDetail)
+        _currentRun.ConfirmedQueue.Enqueue(packageDetail)
 
         deliveryItems = Nothing
         errText = Nothing

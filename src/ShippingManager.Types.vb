@@ -99,16 +99,16 @@ Partial Public Class ShippingManager
             EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.FileOpen, LastMatched)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Master, SecondaryPackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Master, PendingPackage)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.TranSSCC, SlotTwoPackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.TranSSCC, GoodsIssuePackage)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.TranSGTIN, QuaternaryPackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.TranSGTIN, StagedPackage)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Shipping_Label, QuinaryPackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Shipping_Label, CurrentPackage)
             PackageAndEntry.Add(EntryData)
             Return PackageAndEntry
         End Function
