@@ -96,19 +96,19 @@ Partial Public Class ShippingManager
             Dim PackageAndEntry As New List(Of KeyValuePair(Of String, DataTypes.PackageDetail))
             Dim EntryData As New KeyValuePair(Of String, DataTypes.PackageDetail)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.FileOpen, LastMatched)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Location_LastMatched, LastMatched)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Master, PendingPackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Location_Pending, PendingPackage)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.TranSSCC, GoodsIssuePackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Location_GoodsIssue, GoodsIssuePackage)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.TranSGTIN, StagedPackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Location_Staged, StagedPackage)
             PackageAndEntry.Add(EntryData)
 
-            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Shipping_Label, CurrentPackage)
+            EntryData = New KeyValuePair(Of String, DataTypes.PackageDetail)(My.Resources.Location_Current, CurrentPackage)
             PackageAndEntry.Add(EntryData)
             Return PackageAndEntry
         End Function

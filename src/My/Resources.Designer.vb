@@ -188,33 +188,33 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property FileOpen() As String
+        Friend ReadOnly Property Location_LastMatched() As String
             Get
-                Return ResourceManager.GetString("FileOpen", Culture)
+                Return ResourceManager.GetString("Location_LastMatched", Culture)
             End Get
         End Property
 
-        Friend ReadOnly Property Master() As String
+        Friend ReadOnly Property Location_Pending() As String
             Get
-                Return ResourceManager.GetString("Master", Culture)
+                Return ResourceManager.GetString("Location_Pending", Culture)
             End Get
         End Property
 
-        Friend ReadOnly Property TranSSCC() As String
+        Friend ReadOnly Property Location_GoodsIssue() As String
             Get
-                Return ResourceManager.GetString("TranSSCC", Culture)
+                Return ResourceManager.GetString("Location_GoodsIssue", Culture)
             End Get
         End Property
 
-        Friend ReadOnly Property TranSGTIN() As String
+        Friend ReadOnly Property Location_Staged() As String
             Get
-                Return ResourceManager.GetString("TranSGTIN", Culture)
+                Return ResourceManager.GetString("Location_Staged", Culture)
             End Get
         End Property
 
-        Friend ReadOnly Property Shipping_Label() As String
+        Friend ReadOnly Property Location_Current() As String
             Get
-                Return ResourceManager.GetString("Shipping_Label", Culture)
+                Return ResourceManager.GetString("Location_Current", Culture)
             End Get
         End Property
 
