@@ -244,16 +244,16 @@ Public Class RFIDTag
   ''' Table-driven 16-bit CRC. It starts from &amp;HFFFF and inverts the result at the end.
   ''' </summary>
   Private Shared Function CalculatePacketCRC(ByVal packet As Byte()) As Int32
-    Dim workergasket As Int32 = &HFFFF
+    Dim crc As Int32 = &HFFFF
     ' A null packet returns the start value unchanged.
     If packet Is Nothing Then Return &HFFFF
     For Each c As Byte In packet
       ' The left shift leaves extra high bits in the running value. Only bits 8 to 15 reach the
       ' table index, so those extra bits never affect the result.
-      workergasket = ((workergasket << &H8) Xor crc16Lookup(((workergasket >> &H8) Xor c) And &HFF))
+      crc = ((crc << &H8) Xor crc16Lookup(((crc >> &H8) Xor c) And &HFF))
     Next ' c
     ' The mask keeps only the low 16 bits of the inverted value.
-    Return (Not workergasket) And &HFFFF
+    Return (Not crc) And &HFFFF
   End Function
 
   ''' <summary>

@@ -266,16 +266,16 @@ Partial Public Class RfidReader
         _replyReceived.Reset()
 
         ' Emptied so the Dequeue below takes this command's reply and not an older packet.
-        _outgoingQueue.Clear()
+        _replyQueue.Clear()
 
-        _isBusy2 = True
+        _awaitingSetParameterBlock = True
 
         If SendCommand(cmd_buffer) Then
 
             ' Waits at most 2000 ms. On timeout a message box is shown and False is returned.
             If _replyReceived.WaitOne(2000, False) Then
 
-                result = _outgoingQueue.Dequeue()
+                result = _replyQueue.Dequeue()
 
                 If ((result.Quality >> ErrorBitShift) And ErrorBit) = ErrorBit Then
 
@@ -297,7 +297,7 @@ Partial Public Class RfidReader
 
         End If
 
-        _isBusy2 = False
+        _awaitingSetParameterBlock = False
 
         Return commandSuccess
 

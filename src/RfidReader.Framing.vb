@@ -17,11 +17,11 @@ Partial Public Class RfidReader
         _channelId = CByte(EmbeddedDataReader.ReadInt32(23924))
         _priority = CByte(EmbeddedDataReader.ReadInt32(23928))
         _mode = CByte(EmbeddedDataReader.ReadInt32(23932))
-        _label = EmbeddedStringReader.ReadString(23567)
-        _token = EmbeddedStringReader.ReadString(70504)
+        _userName = EmbeddedStringReader.ReadString(23567)
+        _password = EmbeddedStringReader.ReadString(70504)
         _activeAntenna = CType(CByte(EmbeddedDataReader.ReadInt32(23936)), Antenna)
 
-        _outgoingQueue = New Queue(Of Packet)(EmbeddedDataReader.ReadInt32(23940))
+        _replyQueue = New Queue(Of Packet)(EmbeddedDataReader.ReadInt32(23940))
 
         _replyReceived = New AutoResetEvent(EmbeddedDataReader.ReadInt32(23944) <> 0)
         _collectedReplies = New List(Of Packet)
@@ -31,19 +31,19 @@ Partial Public Class RfidReader
         _getIoQueue = New Queue(Of Packet)(EmbeddedDataReader.ReadInt32(23952))
         _getIoSignal = New AutoResetEvent(EmbeddedDataReader.ReadInt32(23956) <> 0)
 
-        _errorQueue = New Queue(Of Packet)(EmbeddedDataReader.ReadInt32(23960))
-        _errorSignal = New AutoResetEvent(EmbeddedDataReader.ReadInt32(23964) <> 0)
+        _parameterBlockQueue = New Queue(Of Packet)(EmbeddedDataReader.ReadInt32(23960))
+        _parameterBlockSignal = New AutoResetEvent(EmbeddedDataReader.ReadInt32(23964) <> 0)
 
         _antennaStatusQueue = New Queue(Of Packet)(EmbeddedDataReader.ReadInt32(23968))
         _antennaStatusSignal = New AutoResetEvent(EmbeddedDataReader.ReadInt32(23972) <> 0)
 
         _isReadingField = EmbeddedDataReader.ReadInt32(23976) <> 0
-        _isConnected = EmbeddedDataReader.ReadInt32(23980) <> 0
-        _isBusy = EmbeddedDataReader.ReadInt32(23984) <> 0
-        _getIoSucceeded = EmbeddedDataReader.ReadInt32(23988) <> 0
-        _isClosing = EmbeddedDataReader.ReadInt32(23992) <> 0
-        _antennaStatusSucceeded = EmbeddedDataReader.ReadInt32(23996) <> 0
-        _isBusy2 = EmbeddedDataReader.ReadInt32(24000) <> 0
+        _awaitingSetOutput = EmbeddedDataReader.ReadInt32(23980) <> 0
+        _awaitingInputNotification = EmbeddedDataReader.ReadInt32(23984) <> 0
+        _awaitingGetIo = EmbeddedDataReader.ReadInt32(23988) <> 0
+        _awaitingParameterBlock = EmbeddedDataReader.ReadInt32(23992) <> 0
+        _awaitingAntennaStatus = EmbeddedDataReader.ReadInt32(23996) <> 0
+        _awaitingSetParameterBlock = EmbeddedDataReader.ReadInt32(24000) <> 0
 
         _timeoutMs = EmbeddedDataReader.ReadInt32(24004)
 
@@ -240,23 +240,23 @@ Partial Public Class RfidReader
             ' Types 45, 46 and 15 share one queue and one reply signal, so a waiter cannot
             ' tell from the signal alone which type arrived.
             Case 45
-                If _isConnected Then
-                    _outgoingQueue.Enqueue(message)
+                If _awaitingSetOutput Then
+                    _replyQueue.Enqueue(message)
                     If (message.Quality And EmbeddedDataReader.ReadInt32(20168)) = EmbeddedDataReader.ReadInt32(20172) Then
                         _replyReceived.Set()
                     End If
                 End If
 
             Case 46
-                If _isBusy Then
-                    _outgoingQueue.Enqueue(message)
+                If _awaitingInputNotification Then
+                    _replyQueue.Enqueue(message)
                     If (message.Quality And EmbeddedDataReader.ReadInt32(20176)) = EmbeddedDataReader.ReadInt32(20180) Then
                         _replyReceived.Set()
                     End If
                 End If
 
             Case 44
-                If _getIoSucceeded Then
+                If _awaitingGetIo Then
                     _getIoQueue.Enqueue(message)
                     If (message.Quality And EmbeddedDataReader.ReadInt32(20184)) = EmbeddedDataReader.ReadInt32(20188) Then
                         _getIoSignal.Set()
@@ -264,15 +264,15 @@ Partial Public Class RfidReader
                 End If
 
             Case 16
-                If _isClosing Then
-                    _errorQueue.Enqueue(message)
+                If _awaitingParameterBlock Then
+                    _parameterBlockQueue.Enqueue(message)
                     If (message.Quality And EmbeddedDataReader.ReadInt32(20192)) = EmbeddedDataReader.ReadInt32(20196) Then
-                        _errorSignal.Set()
+                        _parameterBlockSignal.Set()
                     End If
                 End If
 
             Case 0
-                If _antennaStatusSucceeded Then
+                If _awaitingAntennaStatus Then
                     _antennaStatusQueue.Enqueue(message)
                     If (message.Quality And EmbeddedDataReader.ReadInt32(20200)) = EmbeddedDataReader.ReadInt32(20204) Then
                         _antennaStatusSignal.Set()
@@ -280,8 +280,8 @@ Partial Public Class RfidReader
                 End If
 
             Case 15
-                If _isBusy2 Then
-                    _outgoingQueue.Enqueue(message)
+                If _awaitingSetParameterBlock Then
+                    _replyQueue.Enqueue(message)
                     If (message.Quality And EmbeddedDataReader.ReadInt32(20208)) = EmbeddedDataReader.ReadInt32(20212) Then
                         _replyReceived.Set()
                     End If
@@ -332,19 +332,19 @@ Partial Public Class RfidReader
 
     Public Property UserName As String
         Get
-            Return _label
+            Return _userName
         End Get
         Set(ByVal value As String)
-            _label = value
+            _userName = value
         End Set
     End Property
 
     Public Property Password As String
         Get
-            Return _token
+            Return _password
         End Get
         Set(ByVal value As String)
-            _token = value
+            _password = value
         End Set
     End Property
 

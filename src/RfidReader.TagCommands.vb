@@ -4,7 +4,7 @@ Partial Public Class RfidReader
 
     Public Function setInputNotification(ByVal InputPins As Byte, ByVal Interval As Byte) As Boolean
         Dim return_value As Boolean = False
-        Dim writeBuf(6 * 1 - 1) As Byte
+        Dim writeBuf(5) As Byte
         If Not IsConnected Then Throw New Exception("C# to VB Error: 70106")
         writeBuf(1) = &H1%
         writeBuf(2) = &H66%
@@ -13,11 +13,11 @@ Partial Public Class RfidReader
         ' The event and queue are cleared before sending, so a reply left over from an earlier
         ' command cannot satisfy this wait.
         _replyReceived.Reset()
-        _outgoingQueue.Clear()
-        _isBusy = True
+        _replyQueue.Clear()
+        _awaitingInputNotification = True
         If SendCommand(writeBuf) Then
             If _replyReceived.WaitOne(100, False) Then
-                Dim c As Packet = _outgoingQueue.Dequeue()
+                Dim c As Packet = _replyQueue.Dequeue()
                 ' Bit 7 of Quality flags an error reply. Its first payload byte is kept as the
                 ' error code.
                 If ((c.Quality >> 7) And &H1%) = &H1% Then
@@ -29,9 +29,9 @@ Partial Public Class RfidReader
                 Debug.WriteLine("C# to VB Error: 70353")
             End If
         End If
-        ' Reached on every path that does not throw, so the busy flag is cleared even when
+        ' Reached on every path that does not throw, so the awaiting flag is cleared even when
         ' sending or waiting fails.
-        _isBusy = False
+        _awaitingInputNotification = False
         Return return_value
     End Function
 
@@ -110,8 +110,7 @@ Partial Public Class RfidReader
     End Function
 
     Public Function ReadWithPayload(ByVal BITLEN As Integer, ByRef TagList As List(Of RFIDTag)) As Boolean
-        Dim readBuf(-1 + 11% * 1) As Byte
-        Dim discard(-1 + 0% * 1) As Byte
+        Dim readBuf(10) As Byte
         If Not IsConnected Then Throw New Exception("C# to VB Error: 70106")
         readBuf(0) = &H0%
         readBuf(1) = &H23%
@@ -125,10 +124,10 @@ Partial Public Class RfidReader
     End Function
 
     Public Function WriteTag(ByVal IDLength As TagLength, ByVal EraseOpts As EraseOptions, ByVal WriteOpts As WriteOptions, ByVal IDBytes() As Byte, ByVal DataBytes() As Byte, ByVal DataBitLen As Integer, ByRef WriteError As Integer) As Integer
-        Dim writeBuf(-1 + 0% * 1) As Byte
+        Dim writeBuf(-1) As Byte
         Dim IDByteLen As Integer
         Dim totalPayLen As Integer
-        Dim mdErr(-1 + 0% * 1) As Byte
+        Dim mdErr(-1) As Byte
         _lastError = 0%
         WriteError = 0%
         If Not IsConnected Then Throw New Exception("C# to VB Error: 70106")
@@ -184,8 +183,7 @@ Partial Public Class RfidReader
     End Function
 
     Public Function SetNoHopFrequency(ByVal [step] As Boolean) As Boolean
-        Dim writeBuf(9 * 1 - 1) As Byte
-        Dim discard(-1 + 0% * 1) As Byte
+        Dim writeBuf(8) As Byte
         If Not IsConnected Then Throw New Exception("C# to VB Error: 70106")
         writeBuf(0) = &H0%
         writeBuf(1) = &H5%

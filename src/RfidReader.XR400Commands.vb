@@ -67,15 +67,15 @@ Partial Public Class RfidReader
 
         ' Resetting the event and clearing the queue first keeps a stale reply from an earlier
         ' exchange from being taken as this one.
-        _errorSignal.Reset()
-        _errorQueue.Clear()
+        _parameterBlockSignal.Reset()
+        _parameterBlockQueue.Clear()
 
         ' This flag is true only while the exchange is in flight. It is cleared after the send on
         ' every path.
-        _isClosing = cTrue
+        _awaitingParameterBlock = cTrue
         If SendCommand(lCommandBlock) Then
-            If _errorSignal.WaitOne(GetParameterBlockDfltDivideTime, cFalse) Then
-                lResponse = _errorQueue.Dequeue
+            If _parameterBlockSignal.WaitOne(GetParameterBlockDfltDivideTime, cFalse) Then
+                lResponse = _parameterBlockQueue.Dequeue
                 ' The status bit is found by shifting Quality right by eRspnsStatusIdx and masking
                 ' with rvStsPass. When it is set, the payload holds an error code, not data.
                 If (CByte(lResponse.Quality >> eRspnsStatusIdx) And rvStsPass) = rvStsPass Then
@@ -92,7 +92,7 @@ Partial Public Class RfidReader
                 Call Trace.WriteLine(MtdErrTimeOut)
             End If
         End If
-        _isClosing = cFalse
+        _awaitingParameterBlock = cFalse
         Return Parameters
     End Function
 #End Region
@@ -129,7 +129,7 @@ Partial Public Class RfidReader
         _antennaStatusSignal.Reset()
         _antennaStatusQueue.Clear()
 
-        _antennaStatusSucceeded = cTrue
+        _awaitingAntennaStatus = cTrue
         If SendCommand(lCommandBlock) Then
             If _antennaStatusSignal.WaitOne(GetAntennaStatusDfltTimeOut, cFalse) Then
                 lResponse = _antennaStatusQueue.Dequeue
@@ -170,7 +170,7 @@ Partial Public Class RfidReader
                 Call Trace.WriteLine(MtdErrTimeOut)
             End If
         End If
-        _antennaStatusSucceeded = cFalse
+        _awaitingAntennaStatus = cFalse
         Return Antstatuss
     End Function
 #End Region  '(Method)
@@ -210,7 +210,7 @@ Partial Public Class RfidReader
         _getIoQueue.Clear()
 
         'Poll the Reader for Status
-        _getIoSucceeded = cTrue
+        _awaitingGetIo = cTrue
 
         'Send the Command
         If SendCommand(lCommandBlock) Then
@@ -232,7 +232,7 @@ Partial Public Class RfidReader
                 Call Trace.WriteLine(MtdErrTimeOut)
             End If
         End If
-        _getIoSucceeded = cFalse
+        _awaitingGetIo = cFalse
     End Function
 #End Region
 
@@ -258,16 +258,16 @@ Partial Public Class RfidReader
         ' The event and queue are cleared before sending, so a late reply to an earlier command
         ' cannot be taken as this one's.
         _replyReceived.Reset()
-        _outgoingQueue.Clear()
+        _replyQueue.Clear()
 
         'Poll the Reader for Status
-        _isConnected = cTrue
+        _awaitingSetOutput = cTrue
 
         'Send the Command
         If SendCommand(lCommandBlock) Then
             If _replyReceived.WaitOne(GetIODefaultPollTime, cFalse) Then
-                'dequeues the last responseid which is child to "me._outgoingQueue"
-                lResponse = _outgoingQueue.Dequeue
+                'dequeues the last responseid which is child to "me._replyQueue"
+                lResponse = _replyQueue.Dequeue
                 If (CByte(lResponse.Quality >> eRspnsStatusIdx) And rvStsPass) = rvStsPass Then
                     'The Response Code will have a Status of "Pass" if the Command was sent to the Reader
                     'with no Errors.  The Non-error Result comes in with a Calendar Count and no Status.
@@ -281,7 +281,7 @@ Partial Public Class RfidReader
                 Call Trace.WriteLine(MtdErrTimeOut)
             End If
         End If
-        _isConnected = cFalse
+        _awaitingSetOutput = cFalse
     End Function
 #End Region
 

@@ -10,13 +10,13 @@ Partial Public Class RfidReader
     Private _channelId As Byte
     Private _priority As Byte
     Private _mode As Byte
-    Private _label As String
-    Private _token As String
+    Private _userName As String
+    Private _password As String
     ' Antenna Control
     Private _activeAntenna As Antenna
     ' Socket
     Private _connection As System.Net.Sockets.Socket
-    Private _outgoingQueue As Queue(Of Packet)
+    Private _replyQueue As Queue(Of Packet)
     ''' <summary>
     ''' An AutoResetEvent releases one waiting thread per Set and then resets itself, so one Set
     ''' wakes at most one waiter.
@@ -30,18 +30,18 @@ Partial Public Class RfidReader
     ''' </summary>
     Private _getIoQueue As Queue(Of Packet)
     Private _getIoSignal As AutoResetEvent
-    Private _errorQueue As Queue(Of Packet)
-    Private _errorSignal As AutoResetEvent
+    Private _parameterBlockQueue As Queue(Of Packet)
+    Private _parameterBlockSignal As AutoResetEvent
     Private _antennaStatusQueue As Queue(Of Packet)
     Private _antennaStatusSignal As AutoResetEvent
 
     Private _isReadingField As Boolean
-    Private _isConnected As Boolean
-    Private _isBusy As Boolean
-    Private _getIoSucceeded As Boolean
-    Private _isClosing As Boolean
-    Private _antennaStatusSucceeded As Boolean
-    Private _isBusy2 As Boolean
+    Private _awaitingSetOutput As Boolean
+    Private _awaitingInputNotification As Boolean
+    Private _awaitingGetIo As Boolean
+    Private _awaitingParameterBlock As Boolean
+    Private _awaitingAntennaStatus As Boolean
+    Private _awaitingSetParameterBlock As Boolean
     Private _lastError As Integer
     Private _retryCount As Integer
     Private _timeoutMs As Integer

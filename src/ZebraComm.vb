@@ -25,7 +25,7 @@ Public Class ZebraComm
 	Private portLock As New Object
 	Private isOn As Boolean
 	Private strLineBuffer As System.Text.StringBuilder = Nothing
-	Private bytesPhotoData As System.Text.StringBuilder = Nothing
+	Private strStatusBuffer As System.Text.StringBuilder = Nothing
 	Private queue As Queue(Of String)
 	Private printerStatus As String = Nothing
 	Private RxHistory As New RxHistoryLogger
@@ -270,22 +270,22 @@ Public Class ZebraComm
 				Case &H30, &H31
 					If (strLineBuffer IsNot Nothing) Then
 						strLineBuffer.Append(Chr(b))
-					ElseIf (bytesPhotoData IsNot Nothing) AndAlso bytesPhotoData.Length >= 14 Then
-						printerStatus = bytesPhotoData.ToString()
-						bytesPhotoData = Nothing
+					ElseIf (strStatusBuffer IsNot Nothing) AndAlso strStatusBuffer.Length >= 14 Then
+						printerStatus = strStatusBuffer.ToString()
+						strStatusBuffer = Nothing
 						PQJobCompleteReceived(printerStatus) 'Job completion received
 					Else
-						If (bytesPhotoData Is Nothing) Then bytesPhotoData = New System.Text.StringBuilder
-						bytesPhotoData.Append(Chr(b))
+						If (strStatusBuffer Is Nothing) Then strStatusBuffer = New System.Text.StringBuilder
+						strStatusBuffer.Append(Chr(b))
 					End If
 				Case &H20 To &H7F
 					If (strLineBuffer IsNot Nothing) Then
 						strLineBuffer.Append(Chr(b))
 					Else
-						If (bytesPhotoData Is Nothing) Then
-							bytesPhotoData = New System.Text.StringBuilder
+						If (strStatusBuffer Is Nothing) Then
+							strStatusBuffer = New System.Text.StringBuilder
 						End If
-						bytesPhotoData.Append(Chr(b))
+						strStatusBuffer.Append(Chr(b))
 					End If
 			End Select
 		Next
