@@ -409,8 +409,7 @@ Public Class XR400Control
     End Sub
 
     Private Sub tsk_setparameters(ByVal Task As ThreadTask)
-        Dim lT As ThreadTask = Task
-        If Not mXR400.SetParameterBlock(lT.AntConfig) Then
+        If Not mXR400.SetParameterBlock(Task.AntConfig) Then
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
             mIsConnected = False
         End If
@@ -424,8 +423,7 @@ Public Class XR400Control
     End Sub
 
     Private Sub tsk_setoutput(ByVal Task As ThreadTask)
-        Dim lT As ThreadTask = Task
-        If Not mXR400.setOutput(lT.OutputSelectionMask, lT.OutputLevel) Then
+        If Not mXR400.setOutput(Task.OutputSelectionMask, Task.OutputLevel) Then
             RaiseEvent StatusChange(Me, ReaderTask.Errored)
             mIsConnected = False
         End If
