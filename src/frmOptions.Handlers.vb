@@ -35,7 +35,7 @@ Partial Public Class frmOptions
     ''' </summary>
     Private Sub ToggleConnectButton(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTestConnStr.Click
         btnTestConnStr.Enabled = False
-        IBMLogin()
+        TestDatabaseConnection()
         btnTestConnStr.Enabled = True
     End Sub
 

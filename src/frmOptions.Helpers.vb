@@ -4,7 +4,7 @@ Imports System.Net
 Partial Public Class frmOptions
 
     ' The printer test's baud rate (the printers take 9600) and the test results' captions.
-    Private Const pcTARGET As Integer = 9600
+    Private Const PrinterTestBaudRate As Integer = 9600
     Private Const CstrCLICK_TO_UPDATE As String = "Click Test to update."
     Private Const CstrCLICK_TO_EDIT As String = "Click to edit the port."
     Private Const CstrServerBLANK As String = "No printer found"
@@ -37,7 +37,7 @@ End Enum
 ''' </summary>
 Public NotInheritable Class SqlDBInterface
 
-    Public Shared Sub OpenInBoundDB(ByVal Connection As SqlConnection, ByVal ConnectionString As String)
+    Public Shared Sub OpenConnection(ByVal Connection As SqlConnection, ByVal ConnectionString As String)
         Connection.ConnectionString = ConnectionString
         Connection.Open()
     End Sub

@@ -145,12 +145,12 @@ Partial Public Class frmOptions
     ''' The string is recorded as tested only if both the open and the authentication table step
     ''' succeed. On failure the earlier tested value stays.
     ''' </summary>
-    Private Sub IBMLogin()
+    Private Sub TestDatabaseConnection()
         Dim connStr As String = Trim(txtConnectionString.Text())
 
         Try
             Using conn As New SqlConnection
-                SqlDBInterface.OpenInBoundDB(conn, connStr)
+                SqlDBInterface.OpenConnection(conn, connStr)
                 SqlDBInterface.OpenAuthenticationTable(conn)
                 SqlDBInterface.CloseAndDisposeConnection(conn)
             End Using
@@ -183,7 +183,7 @@ Partial Public Class frmOptions
 
                 ' Only what the call leaves in serverName and portStr is displayed, and both start
                 ' as Nothing.
-                Dim bFoundIt As Boolean = _bottomPrinterControl.TestCommPort(port, pcTARGET, serverName, portStr)
+                Dim bFoundIt As Boolean = _bottomPrinterControl.TestCommPort(port, PrinterTestBaudRate, serverName, portStr)
 
                 If bFoundIt = True Then
                     lblTopAppSerialTestResult.Text = "Printer found"
