@@ -2,7 +2,7 @@ Option Strict On
 
 Public Class HEISlotIOData
   Public SlotNum As Integer = -1
-  Public IODataFormat As Byte 'BeerHEIProtocol.HEIIODataFormat
+  Public IODataFormat As Byte 'the slot's HEI I/O data format
   Public IOData(-1) As Byte
 
   Public ReadOnly Property IsInput() As Boolean
