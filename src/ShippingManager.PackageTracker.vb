@@ -113,7 +113,7 @@ Partial Public Class ShippingManager
 
         ''' <summary>
         ''' LastMatched, CurrentPackage, GoodsIssuedQueue and MatchedQueue are not counted. For
-        ''' example, 3 unscanned packages, 1 pending package and a PendingPackage give 5.
+        ''' example, 3 unscanned packages, 1 in PendingQueue and a PendingPackage give 5.
         ''' </summary>
         Public ReadOnly Property TotalCount As Integer
             Get
